@@ -1,0 +1,18 @@
+Imports GalvaVik.Designer.Cdf
+Namespace Global.GalvaVik.Designer
+
+''' <summary>
+''' Thin wrapper; every lookup goes through CacheUtilsCdf, keyed by path.
+''' </summary>
+Public Class ComponentDefinitionCache
+
+    Public Shared Function GetComponentDefinition(ByVal cbfPath As String, ByVal writeMode As Boolean) _
+        As GalvaVik.Designer.Cdf.ComponentDefinition
+
+        Return CacheUtilsCdf.GetComponentDefinition(cbfPath)
+
+    End Function
+
+End Class
+
+End Namespace

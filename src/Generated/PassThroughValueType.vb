@@ -1,0 +1,23 @@
+Imports System.CodeDom.Compiler
+Namespace Generated
+
+''' <summary>
+'''Type for element mapping_info
+'''
+'''String enumeration for the attribute (formerly property) "PassThroughType"
+''' </summary>
+<System.Serializable(), _
+ System.Xml.Serialization.XmlType(Namespace:="http://www.galvavik.com/designer")>  _
+<System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.42")>  _
+Public Enum PassThroughValueType
+    
+    ''' <summary>
+    ''' ResourceReference is zero, so an unset value of this type means a resource reference.
+    ''' </summary>
+    ResourceReference
+    
+    InlineUnencoded
+    
+    InlineHtmlEncoded
+End Enum
+End Namespace
