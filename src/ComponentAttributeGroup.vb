@@ -203,7 +203,12 @@ Public Class ComponentAttributeGroup
         If Me.attributes IsNot Nothing Then
             Dim en As IDictionaryEnumerator = Me.attributes.GetEnumerator
             Do While en.MoveNext()
-                Clone.CreateOrUpdateAttribute(en.Key.ToString, en.Value.ToString)
+                ' SpecifiedItems holds a list, which the clone gets a copy of.
+                If TypeOf en.Value Is ArrayList Then
+                    Clone.CreateOrUpdateFVEnumerations(New ArrayList(CType(en.Value, ArrayList)))
+                Else
+                    Clone.CreateOrUpdateAttribute(en.Key.ToString, en.Value.ToString)
+                End If
             Loop
         End If
 

@@ -939,7 +939,7 @@ Partial Public Class ComponentDefinitionRoutines
                                 tempComp.InsideItemTemplateSpecified = tempComp.InsideItemTemplate
                             Case "Type"
                             Case "Name"
-                            Case "FieldValueStyle"
+                            Case "FieldValueStyle", "FieldDisplayStyle"
                                 tempComp.FieldValueStyle = ConvertToFVStyleType(passThruVal)
                                 tempComp.FieldValueStyleSpecified = True
                             Case "SpecifiedItems"
@@ -951,6 +951,8 @@ Partial Public Class ComponentDefinitionRoutines
                                 tempComp.Field = passThruVal
                             Case "Table"
                                 tempComp.Table = passThruVal
+                            Case "Layout"
+                                tempComp.Layout = passThruVal
                             ' Text is accepted and dropped, so a TextBox's text never reaches
                             ' the XML.
                             Case "Text" ' for textbox's text property
@@ -1306,6 +1308,8 @@ Partial Public Class ComponentDefinitionRoutines
                             Case "Name"
                             Case "PanelStyle"
                                 tempComp.PanelStyle = val
+                            Case "RecordSource"
+                                tempComp.RecordSource = val
                             Case Else
                                 Throw New ArgumentException("Attribute " & de.Key.ToString & " is not yet supported in compositor type " & typeval)
                         End Select
@@ -1575,6 +1579,8 @@ Partial Public Class ComponentDefinitionRoutines
                                 tempComp.FieldValueStyleSpecified = True
                             Case "SpecifiedItems"
                                 tempComp.SpecifiedItems = ConvertToXmlNVList(CType(de.Value, ArrayList))
+                            Case "ControlClass"
+                                tempComp.ControlClass = val
                             Case "InsideControl"
                                 tempComp.InsideControl = val
                             Case "InsideItemTemplate"
