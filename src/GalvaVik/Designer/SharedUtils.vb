@@ -16,10 +16,11 @@ Public NotInheritable Class SharedUtils
     End Function
 
     ''' <summary>
-    ''' The file under the given folder of the folder this library runs from.
+    ''' The file under the given folder of the folder this library runs from: the folder it was
+    ''' loaded from, not that of a shadow copy, which lacks the files beside it.
     ''' </summary>
     Public Shared Function GetDesignerPath(ByVal folder As String, ByVal fileName As String) As String
-        Dim libraryFolder As String = IO.Path.GetDirectoryName(GetType(SharedUtils).Assembly.Location)
+        Dim libraryFolder As String = IO.Path.GetDirectoryName(New Uri(GetType(SharedUtils).Assembly.CodeBase).LocalPath)
         Return IO.Path.Combine(libraryFolder, folder, fileName)
     End Function
 
