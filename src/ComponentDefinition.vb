@@ -802,7 +802,7 @@ Public Class ComponentDefinition
         Dim attrGrp As ComponentAttributeGroup
         For Each attributeEntry In subComponentAttributeGroups
             attrGrp = attributeEntry.Value
-            If (attrGrp.IsAttributePresent("Type")) AndAlso attrGrp.GetAttribute("Type", Nothing) = "Table" Then
+            If (attrGrp.IsAttributePresent("Type")) AndAlso attrGrp.GetAttribute("Type", Nothing) = "Table" AndAlso attrGrp.IsAttributePresent(attributeName) Then
                 Dim retVal As String = attrGrp.GetAttribute(attributeName, Nothing)
                 If Not (retVal Is Nothing) Then
                     Return retVal

@@ -20,6 +20,17 @@ Friend Module TestCdf
         Return "<ContainedComponent><Name>" & name & "</Name><Type>" & type & "</Type>" & inner & "</ContainedComponent>"
     End Function
 
+    ''' <summary>
+    ''' The PassthroughAttributes element of name and value pairs.
+    ''' </summary>
+    Public Function Passthrough(ByVal ParamArray namesAndValues As String()) As String
+        Dim xml As String = ""
+        For i As Integer = 0 To namesAndValues.Length - 1 Step 2
+            xml &= "<Attribute><Name>" & namesAndValues(i) & "</Name><Value>" & namesAndValues(i + 1) & "</Value></Attribute>"
+        Next
+        Return "<PassthroughAttributes>" & xml & "</PassthroughAttributes>"
+    End Function
+
     Public Function Load(ByVal components As String, Optional ByVal self As String = "<Name>Orders</Name><Type>Page</Type>",
                          Optional ByVal version As String = "3.1", Optional ByVal tail As String = "") As ComponentDefinition
         Dim cd As New ComponentDefinition()
