@@ -225,6 +225,8 @@ Public Class ComponentAttributeGroup
         If Me.QueryDefinition IsNot Nothing AndAlso Me.QueryDefinition.whereClauses IsNot Nothing Then
             Dim en As IDictionaryEnumerator = Me.QueryDefinition.whereClauses.GetEnumerator
             Clone.QueryDefinition = New QueryDefinition
+            Clone.QueryDefinition.Description = Me.QueryDefinition.Description
+            Clone.QueryDefinition.tableAliases = New SortedList(Me.QueryDefinition.tableAliases)
             Clone.QueryDefinition.whereClauses = New SortedList
             Do While en.MoveNext()
                 Dim key As String = en.Key.ToString()
@@ -546,7 +548,7 @@ Public Class ComponentAttributeGroup
         Dim nvPair As NameValuePair
         GetAttributeList = New ArrayList(attributes.Count)
         For i = 0 To attributes.Count - 1
-            nvPair = New NameValuePair(CType(attributes.GetKey(i), String), CType(attributes.GetByIndex(i), String))
+            nvPair = New NameValuePair(CType(attributes.GetKey(i), String), GetAttribute(CType(attributes.GetKey(i), String)))
             GetAttributeList.Add(nvPair)
         Next
     End Function

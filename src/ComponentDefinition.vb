@@ -852,7 +852,7 @@ Public Class ComponentDefinition
         Else
             For Each agrp As ComponentAttributeGroup In subComponentAttributeGroups.Values
                 If agrp.GetAttribute("Type", Nothing) = "FieldValue" Then
-                    If agrp.GetAttribute("InsideControl", Nothing) = panelControlName Then
+                    If agrp.GetAttribute("InsideControl", "") = panelControlName Then
                         If controlTypes Is Nothing OrElse controlTypes.Length = 0 Then
                             ret.Add(agrp)
                         Else
@@ -892,7 +892,7 @@ Public Class ComponentDefinition
         If (controlToUpdate Is Nothing) Then Return Nothing
 
         For Each agrp As ComponentAttributeGroup In subComponentAttributeGroups.Values
-            If agrp.GetAttribute("Type", Nothing) = "ImageButton" AndAlso agrp.GetAttribute("InsideControl", Nothing) = panelControlName Then
+            If agrp.GetAttribute("Type", Nothing) = "ImageButton" AndAlso agrp.GetAttribute("InsideControl", "") = panelControlName Then
 
                 If (agrp.IsPropertyExists("ControlToUpdate")) AndAlso agrp.GetPropertyString("ControlToUpdate") = controlToUpdate.Name Then
                     Return agrp
@@ -918,9 +918,9 @@ Public Class ComponentDefinition
         If (controlToUpdate Is Nothing) Then Return Nothing
 
         For Each agrp As ComponentAttributeGroup In subComponentAttributeGroups.Values
-            If agrp.GetAttribute("Type", Nothing) = "FieldValue" AndAlso agrp.GetAttribute("InsideControl", Nothing) = panelControlName Then
+            If agrp.GetAttribute("Type", Nothing) = "FieldValue" AndAlso agrp.GetAttribute("InsideControl", "") = panelControlName Then
 
-                If (agrp.IsAttributePresent("FieldDisplayStyle")) AndAlso agrp.GetAttribute("FieldDisplayStyle", Nothing) = "Image" Then Return agrp
+                If agrp Is controlToUpdate AndAlso (agrp.IsAttributePresent("FieldDisplayStyle")) AndAlso agrp.GetAttribute("FieldDisplayStyle", Nothing) = "Image" Then Return agrp
             End If
         Next
         Return Nothing
@@ -932,9 +932,9 @@ Public Class ComponentDefinition
         If (controlToUpdate Is Nothing) Then Return Nothing
 
         For Each agrp As ComponentAttributeGroup In subComponentAttributeGroups.Values
-            If agrp.GetAttribute("Type", Nothing) = "FieldValue" AndAlso agrp.GetAttribute("InsideControl", Nothing) = panelControlName Then
+            If agrp.GetAttribute("Type", Nothing) = "FieldValue" AndAlso agrp.GetAttribute("InsideControl", "") = panelControlName Then
 
-                If (agrp.IsAttributePresent("FieldDisplayStyle")) AndAlso agrp.GetAttribute("FieldDisplayStyle", Nothing) = "FileUpload" Then Return agrp
+                If agrp Is controlToUpdate AndAlso (agrp.IsAttributePresent("FieldDisplayStyle")) AndAlso agrp.GetAttribute("FieldDisplayStyle", Nothing) = "FileUpload" Then Return agrp
             End If
         Next
         Return Nothing
@@ -962,7 +962,7 @@ Public Class ComponentDefinition
         Dim ret As New ArrayList
         Dim insideItemTemplate As Boolean
         For Each agrp As ComponentAttributeGroup In subComponentAttributeGroups.Values
-            If agrp.GetAttribute("Type", Nothing) = "ImageButton" AndAlso agrp.GetAttribute("InsideControl", Nothing) = panelControlName Then
+            If agrp.GetAttribute("Type", Nothing) = "ImageButton" AndAlso agrp.GetAttribute("InsideControl", "") = panelControlName Then
 
                 If (Not (agrp.IsPropertyExists("ControlToUpdate"))) Then
                     insideItemTemplate = False
@@ -985,7 +985,7 @@ Public Class ComponentDefinition
         Dim ret As New ArrayList
         Dim insideItemTemplate As Boolean
         For Each agrp As ComponentAttributeGroup In subComponentAttributeGroups.Values
-            If agrp.GetAttribute("Type", Nothing) = "ImageButton" AndAlso agrp.GetAttribute("InsideControl", Nothing) = panelControlName Then
+            If agrp.GetAttribute("Type", Nothing) = "ImageButton" AndAlso agrp.GetAttribute("InsideControl", "") = panelControlName Then
 
                 If (Not (agrp.IsPropertyExists("ControlToUpdate"))) Then
                     insideItemTemplate = False
@@ -1015,7 +1015,7 @@ Public Class ComponentDefinition
             For Each agrp As ComponentAttributeGroup In subComponentAttributeGroups.Values
                 If agrp.GetAttribute("Type", Nothing) = "FieldSort" OrElse (agrp.GetAttribute("Type", Nothing) = "Literal") Then
 
-                    If agrp.GetAttribute("InsideControl", Nothing) = panelControlName Then
+                    If agrp.GetAttribute("InsideControl", "") = panelControlName Then
                         ret.Add(agrp)
                     End If
                 End If
@@ -1031,7 +1031,7 @@ Public Class ComponentDefinition
 
         Else
             For Each agrp As ComponentAttributeGroup In subComponentAttributeGroups.Values
-                If agrp.GetAttribute("Type", Nothing) = "Button" OrElse (agrp.IsPropertyExists("Button-CommandName") AndAlso agrp.GetPropertyString("Button-CommandName", Nothing) = "Search") Then
+                If (agrp.GetAttribute("Type", Nothing) = "Button" OrElse (agrp.IsPropertyExists("Button-CommandName") AndAlso agrp.GetPropertyString("Button-CommandName", Nothing) = "Search")) AndAlso agrp.GetAttribute("InsideControl", "") = panelControlName Then
                     ret.Add(agrp)
                 End If
             Next
@@ -1060,7 +1060,7 @@ Public Class ComponentDefinition
 
         Else
             For Each agrp As ComponentAttributeGroup In subComponentAttributeGroups.Values
-                If agrp.GetAttribute("Type", Nothing) = "SearchFilter" AndAlso agrp.GetAttribute("InsideControl", Nothing) = panelControlName Then
+                If agrp.GetAttribute("Type", Nothing) = "SearchFilter" AndAlso agrp.GetAttribute("InsideControl", "") = panelControlName Then
 
                     ret.Add(agrp)
                 End If
@@ -1083,7 +1083,7 @@ Public Class ComponentDefinition
             For Each agrp As ComponentAttributeGroup In subComponentAttributeGroups.Values
                 If (agrp.GetAttribute("Type", Nothing) = "FieldFilter" OrElse agrp.GetAttribute("Type", Nothing) = "DateFilter") Then
 
-                    If (agrp.GetAttribute("InsideControl", Nothing) = panelControlName) AndAlso agrp.IsPropertyExists("InternalUse:Table") AndAlso agrp.IsPropertyExists("Field") Then
+                    If (agrp.GetAttribute("InsideControl", "") = panelControlName) AndAlso agrp.IsPropertyExists("InternalUse:Table") AndAlso agrp.IsPropertyExists("Field") Then
 
                         If agrp.GetPropertyString("Field") = fieldName AndAlso agrp.IsAttributePresent("FieldDisplayStyle") AndAlso agrp.IsPropertyExists("FilterOperator") AndAlso agrp.GetPropertyString("FilterOperator") = filterOperator Then
                             Return agrp
@@ -1107,7 +1107,7 @@ Public Class ComponentDefinition
 
         Else
             For Each agrp As ComponentAttributeGroup In subComponentAttributeGroups.Values
-                If (agrp.GetAttribute("Type", Nothing) = "Selection" AndAlso agrp.GetAttribute("InsideControl", Nothing) = panelControlName) Then
+                If (agrp.GetAttribute("Type", Nothing) = "Selection" AndAlso agrp.GetAttribute("InsideControl", "") = panelControlName) Then
 
                     If (agrp.GetAttribute("FieldValueStyle", "Label") = "CheckBox" OrElse agrp.GetAttribute("FieldValueStyle", "Label") = "DropDownList" OrElse agrp.GetAttribute("FieldValueStyle", "Label") = "RadioButtonList") Then
                         Return agrp
@@ -1131,7 +1131,7 @@ Public Class ComponentDefinition
             For Each agrp As ComponentAttributeGroup In subComponentAttributeGroups.Values
                 If (agrp.GetAttribute("Type", Nothing) = "FieldFilter" OrElse agrp.GetAttribute("Type", Nothing) = "DateFilter") Then
 
-                    If (agrp.GetAttribute("InsideControl", Nothing) = panelControlName) AndAlso agrp.IsPropertyExists("InternalUse:Table") AndAlso agrp.IsPropertyExists("Field") AndAlso agrp.IsAttributePresent("FieldDisplayStyle") Then
+                    If (agrp.GetAttribute("InsideControl", "") = panelControlName) AndAlso agrp.IsPropertyExists("InternalUse:Table") AndAlso agrp.IsPropertyExists("Field") AndAlso agrp.IsAttributePresent("FieldDisplayStyle") Then
                         ret.Add(agrp)
                     End If
 
@@ -1275,7 +1275,7 @@ Public Class ComponentDefinition
     End Function
 
     Public Sub SetVersion(version As System.Version)
-        xmlComponentDefinition.Version = version.Major.ToString() & "." & version.Minor.ToString() & "." & version.Build.ToString()
+        xmlComponentDefinition.Version = version.Major.ToString() & "." & version.Minor.ToString() & "." & Math.Max(version.Build, 0).ToString()
     End Sub
 
     ''' <summary>

@@ -671,6 +671,10 @@ Partial Public Class ComponentDefinitionRoutines
                     lattrGroup.CreateOrUpdateAttribute("RecordSource", xmlCompositor.RecordSource.ToString)
                     selectSize = selectSize + 1
                 End If
+                If xmlCompositor.Description IsNot Nothing Then
+                    lattrGroup.CreateOrUpdateAttribute("Description", xmlCompositor.Description)
+                    selectSize = selectSize + 1
+                End If
                 If xmlCompositor.PanelStyle IsNot Nothing Then
                     lattrGroup.CreateOrUpdateAttribute("PanelStyle", xmlCompositor.PanelStyle.ToString)
                     selectSize = selectSize + 1
@@ -794,6 +798,9 @@ Partial Public Class ComponentDefinitionRoutines
                 End If
                 If xmlCompositor.UrlKey IsNot Nothing Then
                     lattrGroup.CreateOrUpdateAttribute("UrlKey", xmlCompositor.UrlKey.ToString)
+                End If
+                If xmlCompositor.Description IsNot Nothing Then
+                    lattrGroup.CreateOrUpdateAttribute("Description", xmlCompositor.Description)
                 End If
                 If (xmlCompositor.Width IsNot Nothing) Then
                     lattrGroup.CreateOrUpdateAttribute("Width", xmlCompositor.Width.ToString)

@@ -189,6 +189,30 @@ Public Class AttributeGroupTests
         Assert.Throws(Of Exception)(Function() untyped.Clone())
     End Sub
 
+    <Fact>
+    Public Sub GetAttributeListReadsEachValueAsGetAttributeDoes()
+        Dim g As ComponentAttributeGroup = Load(Comp("StatusField", "FieldValue", "<Field>Status</Field>" &
+            "<SpecifiedItems><Item><Name>Open</Name><Value>1</Value></Item><Item><Name>Closed</Name><Value>2</Value></Item></SpecifiedItems>")).GetCompositor("StatusField")
+        Dim pairs As Dictionary(Of String, String) = g.GetAttributeList().Cast(Of ComponentDefinitionTypes.NameValuePair)().ToDictionary(Function(p) p.Name, Function(p) p.Value)
+        Assert.Equal("Status", pairs("Field"))
+        Assert.Equal("1", pairs("SpecifiedItems"))
+    End Sub
+
+    <Fact>
+    Public Sub ACloneKeepsTheAliasesAndDescriptionOfItsQueryThroughASave()
+        Dim query As New ComponentDefinitionTypes.QueryDefinition With {.Description = "Open orders"}
+        query.AddTableAlias("c", "Customers")
+        query.AddWhereClause(1, New Hashtable From {{"Field", "Status"}, {"TableAlias", "c"}})
+        Dim cd As ComponentDefinition = Load(Comp("OrdersTable", "Table"))
+        cd.setQueryDefinitionInCompositor("OrdersTable", query)
+
+        Dim page As ComponentDefinition = Load(Comp("GoButton", "Button"))
+        page.AddCompositor("OrdersTable", cd.GetCompositor("OrdersTable").Clone())
+        Dim saved As ComponentDefinitionTypes.QueryDefinition = Reload(page).GetCompositor("OrdersTable").QueryDefinition
+        Assert.Equal("Customers", saved.GetAllTableAliases()("c"))
+        Assert.Equal("Open orders", saved.Description)
+    End Sub
+
     Private Shared Function JoinOn(ByVal tableToJoin As String, ByVal leftField As String, ByVal rightField As String) As JoinsListType
         Dim join As New JoinType With {
             .LeftJoinContent = New JoinContentType With {.Field = leftField},

@@ -31,6 +31,14 @@ Public Class PageTests
     End Sub
 
     <Fact>
+    Public Sub SetVersionWritesAMissingBuildAsZero()
+        Dim cd As ComponentDefinition = Load(Comp("OrdersTable", "Table"))
+        cd.SetVersion(New Version(6, 1))
+        Assert.Equal("6.1.0", cd.GetVersionInString())
+        Assert.Equal(New Version(6, 1, 0), Reload(cd).GetVersion())
+    End Sub
+
+    <Fact>
     Public Sub GetVersionRefusesAnUnreadableVersion()
         For Each version As String In {"3", "3.x", ""}
             Dim cd As ComponentDefinition = Load(Comp("OrdersTable", "Table"), version:=version)

@@ -24,7 +24,7 @@ Public Class QueryTests
         Comp("OrderIDLabel", "Literal", "<Field>OrderID</Field>" & InOrders) &
         Comp("OrderDateSort", "FieldSort", InOrders) &
         Comp("GoButton", "Button") &
-        Comp("FindLink", "LinkButton", Passthrough("Button-CommandName", "Search")) &
+        Comp("FindLink", "LinkButton", Passthrough("Button-CommandName", "Search") & InOrders) &
         Comp("FindText", "SearchFilter", InOrders) &
         Comp("StatusFilter", "FieldFilter", "<FieldValueStyle>DropDownList</FieldValueStyle>" &
              Passthrough("InternalUse:Table", "Orders", "Field", "Status", "FilterOperator", "=") & InOrders) &
@@ -65,7 +65,7 @@ Public Class QueryTests
         Assert.Null(Page.GetFieldValue("OrdersTable", "Name"))
         Assert.Equal("AddOrderButton", Page.GetQuickAddButton("OrdersTable", "OrderID").Name)
         Assert.Null(Page.GetQuickAddButton("OrdersTable", "Photo"))
-        Assert.Equal("PhotoField", Page.GetImageField("OrdersTable", "OrderID").Name)
+        Assert.Equal("PhotoField", Page.GetImageField("OrdersTable", "Photo").Name)
         Assert.Null(Page.GetImageField("OrdersTable", "Name"))
         Assert.Equal("FileField", Page.GetFileUploadField("OrdersTable", "FileData").Name)
         Assert.Null(Page.GetFileUploadField("CustomerRecord", "Name"))
@@ -79,10 +79,34 @@ Public Class QueryTests
         Assert.Equal({"OrderDateSort", "OrderIDLabel"}, Names(Page.GetFieldLabels("OrdersTable")))
         Assert.Equal("OrderIDLabel", Page.GetFieldLabel("OrdersTable", "OrderID").Name)
         Assert.Null(Page.GetFieldLabel("OrdersTable", "Photo"))
-        Assert.Equal({"FindLink", "GoButton"}, Names(Page.GetSearchButtons("OrdersTable")))
+        Assert.Equal({"FindLink"}, Names(Page.GetSearchButtons("OrdersTable")))
         Assert.Empty(Page.GetSearchButtons(""))
         Assert.Equal({"FindText"}, Names(Page.GetSearchFilters("OrdersTable")))
         Assert.Empty(Page.GetSearchFilters("CustomerRecord"))
+    End Sub
+
+    <Fact>
+    Public Sub PanelQueriesKeepToThePanelAndFieldNamedAndPassOverControlsOutsideAnyPanel()
+        Dim cd As ComponentDefinition = Load(
+            Comp("OrdersTable", "Table", "<Table>Orders</Table>") &
+            Comp("ExportButton", "ImageButton", InOrders) &
+            Comp("OrderIDLabel", "Literal", "<Field>OrderID</Field>" & InOrders) &
+            Comp("OrdersSearch", "Button", InOrders) &
+            Comp("CustomerRecord", "Record", "<Table>Customers</Table>") &
+            Comp("LogoField", "FieldValue", "<Field>Logo</Field><FieldValueStyle>Image</FieldValueStyle><InsideControl>CustomerRecord</InsideControl>") &
+            Comp("PhotoField", "FieldValue", "<Field>Photo</Field><FieldValueStyle>Image</FieldValueStyle><InsideControl>CustomerRecord</InsideControl>") &
+            Comp("CountryField", "FieldValue", "<Field>Country</Field><FieldValueStyle>DropDownList</FieldValueStyle><InsideControl>CustomerRecord</InsideControl>") &
+            Comp("ContractField", "FieldValue", "<Field>Contract</Field><FieldValueStyle>FileUpload</FieldValueStyle><InsideControl>CustomerRecord</InsideControl>") &
+            Comp("BackButton", "ImageButton") &
+            Comp("PageTitle", "Literal"))
+
+        Assert.Equal({"ExportButton"}, Names(cd.GetPanelButtons("OrdersTable")))
+        Assert.Equal({"OrderIDLabel"}, Names(cd.GetFieldLabels("OrdersTable")))
+        Assert.Equal("PhotoField", cd.GetImageField("CustomerRecord", "Photo").Name)
+        Assert.Null(cd.GetImageField("CustomerRecord", "Country"))
+        Assert.Null(cd.GetFileUploadField("CustomerRecord", "Logo"))
+        Assert.Equal({"OrdersSearch"}, Names(cd.GetSearchButtons("OrdersTable")))
+        Assert.Empty(cd.GetSearchButtons("CustomerRecord"))
     End Sub
 
     <Fact>

@@ -134,4 +134,13 @@ Public Class SaveAndEditTests
         Assert.NotSame(saved.GetFVEnumerations("StatusField"), clone.GetFVEnumerations())
     End Sub
 
+    <Fact>
+    Public Sub DescriptionsOfARecordAndAFieldValueSurviveALoadAndSave()
+        Dim saved As ComponentDefinition = Reload(Load(
+            Comp("OrderRecord", "Record", "<Description>One order</Description><Table>Orders</Table>") &
+            Comp("OrderIDField", "FieldValue", "<Field>OrderID</Field><Description>Order number</Description>")))
+        Assert.Equal("One order", saved.GetCompositorAttribute("OrderRecord", "Description"))
+        Assert.Equal("Order number", saved.GetCompositorAttribute("OrderIDField", "Description"))
+    End Sub
+
 End Class
