@@ -917,12 +917,8 @@ Public Class ComponentDefinition
         Dim controlToUpdate As ComponentAttributeGroup = GetFieldValue(panelControlName, fieldName)
         If (controlToUpdate Is Nothing) Then Return Nothing
 
-        For Each agrp As ComponentAttributeGroup In subComponentAttributeGroups.Values
-            If agrp.GetAttribute("Type", Nothing) = "FieldValue" AndAlso agrp.GetAttribute("InsideControl", "") = panelControlName Then
-
-                If agrp Is controlToUpdate AndAlso (agrp.IsAttributePresent("FieldDisplayStyle")) AndAlso agrp.GetAttribute("FieldDisplayStyle", Nothing) = "Image" Then Return agrp
-            End If
-        Next
+        ' GetFieldValue already found the panel's FieldValue for the field; it must also be shown as Image.
+        If controlToUpdate.GetAttribute("FieldDisplayStyle", "") = "Image" Then Return controlToUpdate
         Return Nothing
 
     End Function
@@ -931,12 +927,8 @@ Public Class ComponentDefinition
         Dim controlToUpdate As ComponentAttributeGroup = GetFieldValue(panelControlName, fieldName)
         If (controlToUpdate Is Nothing) Then Return Nothing
 
-        For Each agrp As ComponentAttributeGroup In subComponentAttributeGroups.Values
-            If agrp.GetAttribute("Type", Nothing) = "FieldValue" AndAlso agrp.GetAttribute("InsideControl", "") = panelControlName Then
-
-                If agrp Is controlToUpdate AndAlso (agrp.IsAttributePresent("FieldDisplayStyle")) AndAlso agrp.GetAttribute("FieldDisplayStyle", Nothing) = "FileUpload" Then Return agrp
-            End If
-        Next
+        ' GetFieldValue already found the panel's FieldValue for the field; it must also be shown as FileUpload.
+        If controlToUpdate.GetAttribute("FieldDisplayStyle", "") = "FileUpload" Then Return controlToUpdate
         Return Nothing
 
     End Function
