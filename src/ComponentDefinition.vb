@@ -1620,9 +1620,8 @@ Public Class ComponentDefinition
 
     ''' <summary>
     ''' After the update the entry is re-keyed under the group's current Name, which is how a
-    ''' "Name" change moves the compositor to its new key. The old key is removed before the
-    ''' Add, so if the new name is already taken the Add throws and the compositor is no longer
-    ''' in the dictionary.
+    ''' "Name" change moves the compositor to its new key. A Name that another compositor
+    ''' holds is refused before anything changes.
     ''' </summary>
     Public Function UpdateCompositorAttribute(compositorName As String, attributeName As String, attributeValue As String) As Boolean
         If (Not subComponentAttributeGroups.Contains(compositorName)) Then
@@ -1630,6 +1629,9 @@ Public Class ComponentDefinition
         End If
         Dim CompositorAttribute As ComponentAttributeGroup
         CompositorAttribute = subComponentAttributeGroups(compositorName)
+        If attributeName = "Name" AndAlso subComponentAttributeGroups.Contains(attributeValue) AndAlso subComponentAttributeGroups(attributeValue) IsNot CompositorAttribute Then
+            Throw New ArgumentException("Compositor " & attributeValue & " has already been added to Self")
+        End If
         Dim ret As Boolean
         ret = CompositorAttribute.UpdateAttribute(attributeName, attributeValue)
         If (subComponentAttributeGroups.Contains(compositorName)) Then

@@ -867,7 +867,7 @@ Partial Public Class ComponentDefinitionRoutines
     End Function
 
     ''' <summary>
-    ''' Inverse of ConvertFromXmlCompositor. Name, Type, passthroughs and the structured members
+    ''' Inverse of ConvertFromXmlCompositor. Name, Type, passthroughs, record info and the structured members
     ''' are copied first. Each type's branch then walks the attribute dictionary and copies only
     ''' the keys that type allows. In most branches an unknown or Nothing key throws, which
     ''' keeps attributes of one type out of another type's XML.
@@ -882,6 +882,14 @@ Partial Public Class ComponentDefinitionRoutines
         ' Passthroughs are always written, in the order GetSortedProperties gives. An empty
         ' set returns Nothing and leaves the element out.
         tempComp.PassthroughAttributes = ConvertToXmlPassthroughNVList(attrGroup.GetSortedProperties())
+        ' Record info is written the same way, Name and Value of each entry, and left out when empty.
+        Dim recordInfo As SortedList = attrGroup.GetSortedRecordInfoProperties()
+        If recordInfo.Count > 0 Then
+            tempComp.RecordInfoAttributes = New Generated.RecordInfoNVType(recordInfo.Count - 1) {}
+            For i As Integer = 0 To recordInfo.Count - 1
+                tempComp.RecordInfoAttributes(i) = New Generated.RecordInfoNVType With {.Name = CStr(recordInfo.GetKey(i)), .Value = CType(recordInfo.GetByIndex(i), RecordInfoValue).Value}
+            Next
+        End If
         If attrGroup.QueryDefinition IsNot Nothing Then
             tempComp.QueryDefinition = ConvertToXmlQueryDefinition(attrGroup.QueryDefinition)
         End If
@@ -2106,11 +2114,11 @@ Partial Public Class ComponentDefinitionRoutines
 
         Dim i As Integer
         Dim cmp As String
-        ' Checks if the language string contains the language name or code.
+        ' Checks if the language string contains the language name or starts with the code.
         For i = 0 To UBound(langString, 1)
             cmp = langString(i, 0)
             If l.ToLowerInvariant.Contains(cmp.ToLowerInvariant) _
-                Or l.ToLowerInvariant.Contains(langString(i, 1)) _
+                Or l.ToLowerInvariant.StartsWith(langString(i, 1)) _
                 Or langString(i, 1).Contains(l.ToLowerInvariant) Then
                 Return langString(i, 1)
             End If

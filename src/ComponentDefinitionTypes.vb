@@ -104,11 +104,8 @@ Public Class ComponentDefinitionTypes
 
         Public Sub AddWhereClause(ByVal position As Integer, ByVal clauseAttributes As IDictionary)
             Dim pos As String = position.ToString()
-            ' A Position the caller already set is kept, even if it differs from the key used
-            ' here.
-            If Not clauseAttributes.Contains("Position") Then
-                clauseAttributes.Add("Position", pos)
-            End If
+            ' The clause's Position follows the position it is added under.
+            clauseAttributes("Position") = pos
             ' check if the table alias exists if it is passed in 
             If clauseAttributes.Contains("TableAlias") Then
                 Dim aliasName As String = clauseAttributes.Item("TableAlias").ToString()
@@ -145,12 +142,12 @@ Public Class ComponentDefinitionTypes
             End If
             whereClauses.Remove(pos)
 
-            'Re-number the where clauses position AFTER a delete.  There can be no gap!
+            'Re-number the where clauses position AFTER a delete, in the order of their numbers.  There can be no gap!
             Dim i As Integer = 1
             Dim de As DictionaryEntry
             Dim newlist As SortedList = New SortedList()
             Dim t As IDictionary
-            For Each de In whereClauses
+            For Each de In whereClauses.Cast(Of DictionaryEntry)().OrderBy(Function(e) CInt(e.Key))
                 t = CType(de.Value, IDictionary)
                 t("Position") = i.ToString
                 newlist.Add(i.ToString, t)
@@ -162,15 +159,15 @@ Public Class ComponentDefinitionTypes
         ''' <summary>
         ''' Drops every clause whose Operand.Type is exactly "Formula" and whose Operand.Value
         ''' equals the formula, ignoring case. The rest are renumbered 1..n even when nothing
-        ''' matches.
+        ''' matches, in the order of their numbers.
         ''' </summary>
         Public Sub RemoveWhereClauseWithFormula(ByVal formula As String)
-            'Re-number the where clauses position AFTER a delete.  There can be no gap!
+            'Re-number the where clauses position AFTER a delete, in the order of their numbers.  There can be no gap!
             Dim i As Integer = 1
             Dim de As DictionaryEntry
             Dim newlist As SortedList = New SortedList()
             Dim t As IDictionary
-            For Each de In whereClauses
+            For Each de In whereClauses.Cast(Of DictionaryEntry)().OrderBy(Function(e) CInt(e.Key))
                 t = CType(de.Value, IDictionary)
                 If t("Operand.Type") IsNot Nothing AndAlso t("Operand.Type").ToString = "Formula" AndAlso t("Operand.Value") IsNot Nothing AndAlso t("Operand.Value").ToString.ToLower = formula.ToLower Then
                     ' no nothing, just remove from list

@@ -45,8 +45,7 @@ Public Class QueryDefinitionTests
         Assert.Throws(Of ArgumentException)(Sub() query.AddWhereClause(1, Clause("Field", "Status", "TableAlias", "x")))
         query.AddWhereClause(1, Clause("Field", "Status", "TableAlias", "o"))
         query.AddWhereClause(2, Clause("Field", "Total", "Position", "7"))
-        Assert.Equal("1", query.GetWhereClause(1)("Position"))
-        Assert.Equal("7", query.GetWhereClause(2)("Position"))
+        Assert.Equal({"1:Status", "2:Total"}, Fields(query))
 
         query.RemoveTableAlias("o")
         Assert.False(query.TableAliasExists("o"))
@@ -62,6 +61,27 @@ Public Class QueryDefinitionTests
         query.AddWhereClause(4, Clause("Field", "D", "Operand.Type", "Formula", "Operand.Value", "Total > 9"))
         query.RemoveWhereClauseWithFormula("total > 5")
         Assert.Equal({"1:B", "2:D"}, Fields(query))
+    End Sub
+
+    <Fact>
+    Public Sub AppendedClausesTakeTheirNewPositionAndRemovalsRenumberInTheOrderOfTheNumbers()
+        Dim query As New QueryDefinition()
+        query.AddWhereClause(1, Clause("Field", "Status"))
+        query.AddWhereClause(2, Clause("Field", "Total"))
+        Dim other As New QueryDefinition()
+        other.AddWhereClause(1, Clause("Field", "Region"))
+        query.AppendQueryDefinition(other)
+        Dim cd As ComponentDefinition = Load(Comp("OrdersTable", "Table"))
+        cd.setQueryDefinitionInCompositor("OrdersTable", query)
+        Assert.Equal({"1:Status", "2:Total", "3:Region"}, Fields(Reload(cd).GetCompositor("OrdersTable").QueryDefinition))
+
+        query = New QueryDefinition()
+        For i As Integer = 1 To 11
+            query.AddWhereClause(i, Clause("Field", "F" & i))
+        Next
+        query.RemoveWhereClause(1)
+        query.RemoveWhereClauseWithFormula("none")
+        Assert.Equal(Enumerable.Range(2, 10).Select(Function(i) (i - 1) & ":F" & i).ToArray(), Fields(query))
     End Sub
 
     <Fact>

@@ -102,6 +102,14 @@ Public Class SaveAndEditTests
     End Sub
 
     <Fact>
+    Public Sub RenamingToATakenNameIsRefusedAndTheComponentStays()
+        Dim cd As ComponentDefinition = Load(OrdersPage & Comp("Total", "FieldValue") & Comp("Freight", "FieldValue"))
+        Assert.Throws(Of ArgumentException)(Function() cd.RenameCompositor("Total", "Freight"))
+        Assert.Equal(New String() {"Freight", "OrderIDField", "OrdersTable", "Total"}, Reload(cd).GetCompositors().Select(Function(g) g.Name).ToArray())
+        Assert.Equal("Total", cd.GetCompositor("Total").Name)
+    End Sub
+
+    <Fact>
     Public Sub SelfRefusesAnAttributeItDoesNotSupport()
         Dim cd As ComponentDefinition = Load(OrdersPage)
         Dim self As New ComponentAttributeGroup(cd)
@@ -141,6 +149,15 @@ Public Class SaveAndEditTests
             Comp("OrderIDField", "FieldValue", "<Field>OrderID</Field><Description>Order number</Description>")))
         Assert.Equal("One order", saved.GetCompositorAttribute("OrderRecord", "Description"))
         Assert.Equal("Order number", saved.GetCompositorAttribute("OrderIDField", "Description"))
+    End Sub
+
+    <Fact>
+    Public Sub RecordInfoIsSavedAndTheSavedTextPassesTheSchema()
+        Dim text As String = Load(Comp("TotalField", "FieldValue",
+            "<RecordInfoAttributes><Attribute><Name>Caption</Name><Value>Order total</Value></Attribute></RecordInfoAttributes>")).ToStrXml()
+        Dim saved As New ComponentDefinition()
+        saved.FromXml(System.Text.Encoding.Unicode.GetBytes(text))
+        Assert.Equal("Order total", saved.GetCompositor("TotalField").GetRecordInfoAttribute("Caption"))
     End Sub
 
 End Class
