@@ -261,27 +261,27 @@ Public Class ComponentAttributeGroup
 
 #Region "CreateOrUpdateAttribute"
     Public Function CreateOrUpdateAttribute(ByVal name As String, ByVal value As Generated.PaginationType) As Boolean
-        CreateOrUpdateAttribute(name, [Enum].GetName(GetType(Generated.PaginationType), value))
+        Return CreateOrUpdateAttribute(name, [Enum].GetName(GetType(Generated.PaginationType), value))
     End Function
 
     Public Function CreateOrUpdateAttribute(ByVal name As String, ByVal value As Generated.FieldStatisticScope) As Boolean
-        CreateOrUpdateAttribute(name, [Enum].GetName(GetType(Generated.FieldStatisticScope), value))
+        Return CreateOrUpdateAttribute(name, [Enum].GetName(GetType(Generated.FieldStatisticScope), value))
     End Function
 
     Public Function CreateOrUpdateAttribute(ByVal name As String, ByVal value As Generated.FieldStatisticType) As Boolean
-        CreateOrUpdateAttribute(name, [Enum].GetName(GetType(Generated.FieldStatisticType), value))
+        Return CreateOrUpdateAttribute(name, [Enum].GetName(GetType(Generated.FieldStatisticType), value))
     End Function
 
     Public Function CreateOrUpdateAttribute(ByVal name As String, ByVal value As Generated.FieldValueStyleType) As Boolean
-        CreateOrUpdateAttribute(name, [Enum].GetName(GetType(Generated.FieldValueStyleType), value))
+        Return CreateOrUpdateAttribute(name, [Enum].GetName(GetType(Generated.FieldValueStyleType), value))
     End Function
 
     Public Function CreateOrUpdateAttribute(ByVal name As String, ByVal value As Generated.ComponentType) As Boolean
-        CreateOrUpdateAttribute(name, [Enum].GetName(GetType(Generated.ComponentType), value))
+        Return CreateOrUpdateAttribute(name, [Enum].GetName(GetType(Generated.ComponentType), value))
     End Function
 
     Public Function CreateOrUpdateAttribute(ByVal name As String, ByVal value As Generated.ComponentSubType) As Boolean
-        CreateOrUpdateAttribute(name, [Enum].GetName(GetType(Generated.ComponentSubType), value))
+        Return CreateOrUpdateAttribute(name, [Enum].GetName(GetType(Generated.ComponentSubType), value))
     End Function
 
     ''' <summary>
@@ -385,7 +385,7 @@ Public Class ComponentAttributeGroup
         ' (although this should never happen).
         '
         message = "Attribute " & name & " does not exist in compositor " & (CStr(attributes.Item(ComponentAttributeType.Name))) & _
-          " in file " & componentDef.GetCdfPath
+          " in file " & componentDef?.GetCdfPath
         Throw New ArgumentException(message)
     End Function
 
@@ -525,7 +525,7 @@ Public Class ComponentAttributeGroup
             If ignoreException Then
                 Return False
             End If
-            message = "Attribute " & name & " does not exist in compositor " & (CStr(attributes.Item(ComponentAttributeType.Name))) & " in file " & componentDef.GetCdfPath
+            message = "Attribute " & name & " does not exist in compositor " & (CStr(attributes.Item(ComponentAttributeType.Name))) & " in file " & componentDef?.GetCdfPath
             Throw New ArgumentException(message)
         End If
         Return True

@@ -35,7 +35,7 @@ Partial Public Class ComponentDefinitionRoutines
             Return Nothing
         End If
 
-        Dim xmlEventBindings = New Generated.EventBindingType(eventBindings.Count) {}
+        Dim xmlEventBindings = New Generated.EventBindingType(eventBindings.Count - 1) {}
 
         Dim i As Integer = 0
 
@@ -344,7 +344,7 @@ Partial Public Class ComponentDefinitionRoutines
         Dim obj As Object
         Dim entry As DictionaryEntry
         Dim where As IDictionary
-        tempQueryDef.WhereClause = New Generated.WhereClauseType(queryDef.whereClauses.Count) {}
+        tempQueryDef.WhereClause = New Generated.WhereClauseType(queryDef.whereClauses.Count - 1) {}
         ' Each entry of whereClauses is a DictionaryEntry whose Value is the attribute
         ' dictionary of one clause. The key is not written, because Position travels inside
         ' the attributes. Output order follows the enumeration order of whereClauses.
@@ -363,7 +363,7 @@ Partial Public Class ComponentDefinitionRoutines
         ' Nothing and the element is left out. Each key is the alias name and each value the
         ' table name, and both must be strings or DirectCast throws.
         If tableAlias.Count > 0 Then
-            tempQueryDef.TableAliases = New Generated.AliasType(tableAlias.Count) {}
+            tempQueryDef.TableAliases = New Generated.AliasType(tableAlias.Count - 1) {}
             i = 0
             For Each obj In tableAlias
                 entry = DirectCast(obj, DictionaryEntry)
@@ -2114,11 +2114,12 @@ Partial Public Class ComponentDefinitionRoutines
 
         Dim i As Integer
         Dim cmp As String
-        ' Checks if the language string contains the language name or starts with the code.
+        ' Checks if the language string contains the language name or starts with the code as a
+        ' whole part, so "et-EE" gives "et" while "Estonian" is not taken for "es".
         For i = 0 To UBound(langString, 1)
             cmp = langString(i, 0)
             If l.ToLowerInvariant.Contains(cmp.ToLowerInvariant) _
-                Or l.ToLowerInvariant.StartsWith(langString(i, 1)) _
+                Or (l.ToLowerInvariant & "-").StartsWith(langString(i, 1) & "-") _
                 Or langString(i, 1).Contains(l.ToLowerInvariant) Then
                 Return langString(i, 1)
             End If

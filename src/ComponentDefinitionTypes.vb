@@ -213,8 +213,8 @@ Public Class ComponentDefinitionTypes
                 Dim clauseMatch As Boolean = True
                 Do While clauseVals.MoveNext
                     Dim key As String = clauseVals.Key.ToString()
-                    Dim val As String = clauseVals.Value.ToString()
-                    If whereclause.Contains(key) AndAlso whereclause(key) IsNot Nothing AndAlso StringUtils.InvariantEquals(whereclause(key).ToString(), val, False) Then
+                    Dim val As String = CStr(clauseVals.Value)
+                    If whereclause.Contains(key) AndAlso StringUtils.InvariantEquals(CStr(whereclause(key)), val, False) Then
                         'match
                     Else
 

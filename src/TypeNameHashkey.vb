@@ -40,9 +40,9 @@ Public Class TypeNameHashkey
     End Function
 
     Public Overrides Function GetHashCode() As Integer
-        ' Hashes type + "." + name even when Type is empty, giving ".Title" for a key with no
-        ' type.
-        Return GetKey2(Name, Type)
+        ' Hashes the dotted form that Equals compares, so a key with no type hashes its Name alone.
+        If Type <> "" Then Return GetKey2(Name, Type)
+        Return (Name & "").GetHashCode()
     End Function
 
     Public Overrides Function Equals(ByVal obj As Object) As Boolean

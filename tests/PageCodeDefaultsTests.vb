@@ -66,7 +66,7 @@ Public Class PageCodeDefaultsTests
     <Fact>
     Public Sub LanguageFollowsTheDesignerCulture()
         Try
-            For Each cultureAndCode As String() In {({"fr-FR", "fr"}), ({"pt-BR", "pt-br"}), ({"fr-CA", "fr"}), ({"es-AR", "es"}), ({"sv-FI", "sv"}), ({"xx-XX", "en"})}
+            For Each cultureAndCode As String() In {({"fr-FR", "fr"}), ({"pt-BR", "pt-br"}), ({"fr-CA", "fr"}), ({"es-AR", "es"}), ({"sv-FI", "sv"}), ({"Estonian", "et"}), ({"xx-XX", "en"})}
                 SessionState.Item("DesignerUICulture") = cultureAndCode(0)
                 Assert.Equal(cultureAndCode(1), ComponentDefinitionRoutines.getDefaultRTEValue("Language"))
             Next

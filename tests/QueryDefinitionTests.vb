@@ -89,6 +89,7 @@ Public Class QueryDefinitionTests
         Dim query As New QueryDefinition()
         query.AddTableAlias("o", "Orders")
         query.AddWhereClause(1, Clause("Field", "Status"))
+        query.AddWhereClause(2, Clause("Field", "Code", "Operand.Type", "Constant", "Operand.Value", Nothing))
         Dim other As New QueryDefinition()
         other.AddTableAlias("o", "Others")
         other.AddTableAlias("c", "Customers")
@@ -99,8 +100,9 @@ Public Class QueryDefinitionTests
         query.AppendQueryDefinition(Nothing)
         Assert.Equal("Orders", query.GetAllTableAliases()("o"))
         Assert.Equal("Customers", query.GetAllTableAliases()("c"))
-        Assert.Equal({"1:Status", "2:Region"}, Fields(query))
+        Assert.Equal({"1:Status", "2:Code", "3:Region"}, Fields(query))
 
+        Assert.True(query.IsWhereClauseExist(Clause("Field", "Code", "Position", "2", "Operand.Type", "Constant", "Operand.Value", Nothing)))
         Assert.True(query.IsWhereClauseExist(Clause("Field", "Status", "Position", "1", "Operator", "=")))
         Assert.False(query.IsWhereClauseExist(Clause("Field", "Status")))
         Assert.False(query.IsWhereClauseExist(Nothing))
@@ -122,6 +124,8 @@ Public Class QueryDefinitionTests
             "CompareDFKA", "Default", "IgnoreBlankString", "No"))
         Dim cd As ComponentDefinition = Load(Comp("OrdersTable", "Table"))
         cd.setQueryDefinitionInCompositor("OrdersTable", query)
+        Dim converted = ComponentDefinitionRoutines.ConvertToXmlQueryDefinition(query)
+        Assert.Equal({query.whereClauses.Count, 1}, {converted.WhereClause.Length, converted.TableAliases.Length})
 
         Dim loaded As QueryDefinition = Reload(cd).GetCompositor("OrdersTable").QueryDefinition
         Assert.Equal("Open orders", loaded.Description)

@@ -85,6 +85,7 @@ Public Class SaveAndEditTests
         Assert.Equal("OrderList", saved.GetSelfAttribute("Name"))
         Assert.False(saved.IsSelfAttributeExisting("Description"))
         Assert.Equal("SaveButton", CType(saved.GetEventBindingsForSelf()(0), ProducerConsumerPair).Producer)
+        Assert.Single(ComponentDefinitionRoutines.ConvertToXmlEventBindings(saved.GetEventBindingsForSelf()))
         Assert.Equal("Page", CType(saved.GetCompositor("CancelButton").eventBindings(0), ProducerConsumerPair).Consumer)
         Assert.Equal("Status", saved.GetCompositor("OrdersTable").QueryDefinition.GetWhereClause(1)("Field"))
     End Sub

@@ -40,6 +40,7 @@ Public Class SubstitutionTests
         Dim table As New Hashtable From {{New TypeNameHashkey("Page", "Title"), 1}, {New TypeNameHashkey("", "Name"), 2}}
         Assert.Equal(1, table(New TypeNameHashkey("Page", "Title")))
         Assert.Equal(2, table(New TypeNameHashkey(Nothing, "Name")))
+        Assert.Equal(1, table(New TypeNameHashkey("", "Page.Title")))
         Assert.Null(table(New TypeNameHashkey("Data", "Title")))
         Assert.Equal("Page.Title", New TypeNameHashkey("Page", "Title").ToString())
         Assert.False(New TypeNameHashkey("Page", "Title").Equals(Nothing))
