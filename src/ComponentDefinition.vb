@@ -347,17 +347,17 @@ Public Class ComponentDefinition
     ''' </summary>
     Public Function GetSubComponentAttributeGroups(xmlStr As String) As IDictionary
         Dim xmlReader As XmlTextReader = Nothing
-        Dim read1 As IO.StringReader
+        Dim stringReader As IO.StringReader
         Try
-            read1 = New IO.StringReader(xmlStr)
-            xmlReader = New XmlTextReader(read1)
+            stringReader = New IO.StringReader(xmlStr)
+            xmlReader = New XmlTextReader(stringReader)
         Finally
             If Not IsNothing(xmlReader) Then xmlReader.Close()
         End Try
 
         Try
-            read1 = New IO.StringReader(xmlStr)
-            xmlReader = New XmlTextReader(read1)
+            stringReader = New IO.StringReader(xmlStr)
+            xmlReader = New XmlTextReader(stringReader)
             xmlReader.XmlResolver = Nothing
             readCdf(xmlReader, True)
         Finally
@@ -446,39 +446,39 @@ Public Class ComponentDefinition
         If queryAttributes Is Nothing Then
             retArrayList = New ArrayList(subComponentAttributeGroups.Count)
             Dim attributeEntry As DictionaryEntry
-            Dim enum3 As IDictionaryEnumerator
-            enum3 = subComponentAttributeGroups.GetEnumerator
-            Do While enum3.MoveNext
-                attributeEntry = enum3.Current
+            Dim allEntries As IDictionaryEnumerator
+            allEntries = subComponentAttributeGroups.GetEnumerator
+            Do While allEntries.MoveNext
+                attributeEntry = allEntries.Current
                 retArrayList.Add(attributeEntry.Value)
             Loop
             Return retArrayList
         End If
 
         retArrayList = New ArrayList(0)
-        Dim attributeEntry2 As DictionaryEntry
-        Dim attrGrp2 As ComponentAttributeGroup
-        Dim enum2 As IDictionaryEnumerator
-        enum2 = subComponentAttributeGroups.GetEnumerator
-        Do While enum2.MoveNext
-            attributeEntry2 = enum2.Current
-            attrGrp2 = attributeEntry2.Value
+        Dim entry As DictionaryEntry
+        Dim attrGrp As ComponentAttributeGroup
+        Dim entries As IDictionaryEnumerator
+        entries = subComponentAttributeGroups.GetEnumerator
+        Do While entries.MoveNext
+            entry = entries.Current
+            attrGrp = entry.Value
             Dim allAttributesMatch As Boolean = True
 
             Dim searchQ As ComponentDefinitionTypes.NameValuePair
             For Each searchQ In queryAttributes
-                If (attrGrp2.IsAttributePresent(searchQ.Name)) Then
-                    Dim str As String = attrGrp2.GetAttribute(searchQ.Name, Nothing)
-                    If str IsNot Nothing Then
-                        If Not str.Equals(searchQ.Value) Then
+                If (attrGrp.IsAttributePresent(searchQ.Name)) Then
+                    Dim attributeValue As String = attrGrp.GetAttribute(searchQ.Name, Nothing)
+                    If attributeValue IsNot Nothing Then
+                        If Not attributeValue.Equals(searchQ.Value) Then
                             allAttributesMatch = False
                             Exit For
                         End If
                     End If
-                ElseIf (attrGrp2.IsPropertyExists(searchQ.Name)) Then
-                    Dim str2 As String = attrGrp2.GetProperty(searchQ.Name).Value
-                    If str2 IsNot Nothing Then
-                        If Not str2.Equals(searchQ.Value) Then
+                ElseIf (attrGrp.IsPropertyExists(searchQ.Name)) Then
+                    Dim propertyValue As String = attrGrp.GetProperty(searchQ.Name).Value
+                    If propertyValue IsNot Nothing Then
+                        If Not propertyValue.Equals(searchQ.Value) Then
                             allAttributesMatch = False
                             Exit For
                         End If
@@ -489,7 +489,7 @@ Public Class ComponentDefinition
                 End If
             Next searchQ
             If allAttributesMatch Then
-                retArrayList.Add(attrGrp2)
+                retArrayList.Add(attrGrp)
             End If
         Loop
         Return retArrayList
@@ -502,12 +502,12 @@ Public Class ComponentDefinition
     ''' </summary>
     Public Function ToStrXml() As String
         Dim serializer As XmlSerializer
-        Dim writer2 As IO.StringWriter
-        writer2 = New IO.StringWriter
+        Dim stringWriter As IO.StringWriter
+        stringWriter = New IO.StringWriter
         Dim xmlSetting As New XmlWriterSettings
         xmlSetting.Encoding = New UTF8Encoding
         Dim xmlWriter As XmlWriter
-        xmlWriter = XmlWriter.Create(writer2, xmlSetting)
+        xmlWriter = XmlWriter.Create(stringWriter, xmlSetting)
 
         serializer = New XmlSerializer(GetType(Generated.ComponentDefinition))
         RenewSelfXml()
@@ -517,9 +517,9 @@ Public Class ComponentDefinition
         xmlWriter.Close()
         Dim s As StringBuilder
 
-        s = writer2.GetStringBuilder()
-        writer2.Flush()
-        writer2.Close()
+        s = stringWriter.GetStringBuilder()
+        stringWriter.Flush()
+        stringWriter.Close()
 
 
         Return s.ToString
@@ -531,12 +531,12 @@ Public Class ComponentDefinition
     ''' </summary>
     Public Function ToStrXml(ByVal comps As ComponentAttributeGroup()) As String
         Dim serializer As XmlSerializer
-        Dim writer2 As IO.StringWriter
-        writer2 = New IO.StringWriter
+        Dim stringWriter As IO.StringWriter
+        stringWriter = New IO.StringWriter
         Dim xmlSetting As New XmlWriterSettings
         xmlSetting.Encoding = New UTF8Encoding
         Dim xmlWriter As XmlWriter
-        xmlWriter = XmlWriter.Create(writer2, xmlSetting)
+        xmlWriter = XmlWriter.Create(stringWriter, xmlSetting)
 
         serializer = New XmlSerializer(GetType(Generated.ComponentDefinition))
         RenewSelfXml()
@@ -546,9 +546,9 @@ Public Class ComponentDefinition
         xmlWriter.Close()
         Dim s As StringBuilder
 
-        s = writer2.GetStringBuilder()
-        writer2.Flush()
-        writer2.Close()
+        s = stringWriter.GetStringBuilder()
+        stringWriter.Flush()
+        stringWriter.Close()
 
 
         Return s.ToString
@@ -560,9 +560,9 @@ Public Class ComponentDefinition
     ''' </summary>
     Public Function ToXPathDocument() As XPath.XPathDocument
 
-        Dim entry1 As New XPath.XPathDocument(myCdfPath)
+        Dim document As New XPath.XPathDocument(myCdfPath)
 
-        Return entry1
+        Return document
     End Function
 
     ''' <summary>
@@ -573,8 +573,8 @@ Public Class ComponentDefinition
         Dim xmlReader As XmlTextReader = Nothing
         Try
 
-            Dim read1 As New IO.StringReader(xmlStr)
-            xmlReader = New XmlTextReader(read1)
+            Dim stringReader As New IO.StringReader(xmlStr)
+            xmlReader = New XmlTextReader(stringReader)
             xmlReader.XmlResolver = Nothing
             readCdf(xmlReader)
         Finally
@@ -594,8 +594,8 @@ Public Class ComponentDefinition
 
 
         Try
-            Dim read1 As New IO.StreamReader(filePath)
-            xmlReader = New XmlTextReader(read1)
+            Dim streamReader As New IO.StreamReader(filePath)
+            xmlReader = New XmlTextReader(streamReader)
             xmlReader.XmlResolver = Nothing
             retVal.readCdf(xmlReader, False)
         Finally
@@ -666,7 +666,7 @@ Public Class ComponentDefinition
 
         'we need to set the xml declaration encoding to utf-8
         Dim xmlnode As XmlNode = Nothing
-        Dim s_compDef As ComponentDefinition = Nothing
+        Dim readBack As ComponentDefinition = Nothing
 
         ' ToStrXml writes into a StringWriter, and a TextWriter's encoding (UTF-16) wins over
         ' the UTF8Encoding setting, so the declaration it emits says utf-16. This swaps it for
@@ -683,11 +683,10 @@ Public Class ComponentDefinition
         SharedUtils.WriteXmlFile(filePath, doc)
 
         ' ensure read back cdf file is valid
-        s_compDef = Nothing
         ' The reload goes through the normal constructor, so a written file that cannot be
         ' deserialized surfaces as the InvalidOperationException from readCdf, after the file
         ' is already on disk.
-        If IO.File.Exists(filePath) Then s_compDef = New ComponentDefinition(filePath)
+        If IO.File.Exists(filePath) Then readBack = New ComponentDefinition(filePath)
     End Sub
 
     ''' <summary>
@@ -730,13 +729,9 @@ Public Class ComponentDefinition
 
         Try
             Do While xmlValReader.Read()
-                Dim str As String = xmlValReader.Name
-
             Loop
         Catch ex As System.Exception
-            Dim excStr As String
-            excStr = ex.Message
-            Throw New InvalidOperationException(excStr)
+            Throw New InvalidOperationException(ex.Message)
         Finally
             xmlValReader.Close()
         End Try
@@ -761,9 +756,7 @@ Public Class ComponentDefinition
                 xmlComponentDefinition = CType(serializer.Deserialize(cdfReader), Generated.ComponentDefinition)
             End If
         Catch ex As System.Exception
-            Dim excStr As String
-            excStr = ex.Message
-            Throw New InvalidOperationException(excStr)
+            Throw New InvalidOperationException(ex.Message)
         Finally
             serializer = Nothing
         End Try
