@@ -383,9 +383,7 @@ Partial Public Class ComponentDefinitionRoutines
     ''' element must be an IDictionary shaped like the output of ConvertFromXMLQuery.
     ''' </summary>
     Public Shared Function ConvertToXmlQuerys(querys As ArrayList) As Generated.QueryType()
-        Dim j As Integer
         Dim qrys As New List(Of Generated.QueryType)
-        j = 0
         Dim query As IDictionary
         For Each query In querys
             qrys.Add(ConvertToXMLQuery(query))
@@ -500,38 +498,36 @@ Partial Public Class ComponentDefinitionRoutines
     ''' needs a case here and in ConvertToXmlCompositor.
     ''' </summary>
     Public Shared Function ConvertFromXmlCompositor(xmlCompositor As Generated.ContainedComponentType) As ComponentAttributeGroup
-        Dim lattrGroup As ComponentAttributeGroup
-        lattrGroup = New ComponentAttributeGroup(Nothing)
+        Dim attrGroup As ComponentAttributeGroup
+        attrGroup = New ComponentAttributeGroup(Nothing)
         ' Name and Type are always set, even when the XML left them empty.
         ' ConvertToXmlCompositor reads both back before anything else.
-        lattrGroup.CreateOrUpdateAttribute("Name", xmlCompositor.Name)
-        lattrGroup.CreateOrUpdateAttribute("Type", xmlCompositor.Type)
+        attrGroup.CreateOrUpdateAttribute("Name", xmlCompositor.Name)
+        attrGroup.CreateOrUpdateAttribute("Type", xmlCompositor.Type)
         If xmlCompositor.InsideControl IsNot Nothing Then
-            lattrGroup.CreateOrUpdateAttribute("InsideControl", xmlCompositor.InsideControl)
+            attrGroup.CreateOrUpdateAttribute("InsideControl", xmlCompositor.InsideControl)
         End If
 
         ' InsideItemTemplate is recorded only when True, as the text "True", which
         ' Boolean.Parse in ConvertToXmlCompositor accepts. A missing attribute and False look
         ' the same afterwards.
         If xmlCompositor.InsideItemTemplate = True Then
-            lattrGroup.CreateOrUpdateAttribute("InsideItemTemplate", xmlCompositor.InsideItemTemplate.ToString)
+            attrGroup.CreateOrUpdateAttribute("InsideItemTemplate", xmlCompositor.InsideItemTemplate.ToString)
         End If
         If xmlCompositor.ControlClass IsNot Nothing Then
-            lattrGroup.CreateOrUpdateAttribute("ControlClass", xmlCompositor.ControlClass)
+            attrGroup.CreateOrUpdateAttribute("ControlClass", xmlCompositor.ControlClass)
         End If
         If xmlCompositor.ParentControlName IsNot Nothing Then
-            lattrGroup.CreateOrUpdateAttribute("ParentControlName", xmlCompositor.ParentControlName)
+            attrGroup.CreateOrUpdateAttribute("ParentControlName", xmlCompositor.ParentControlName)
         End If
         Dim passThru As Generated.PassThroughNVType
         Dim value As String
-        Dim type As Generated.PassThroughValueType
         If xmlCompositor.PassthroughAttributes IsNot Nothing Then
             ' Passthrough entries keep their PassThroughValueType. ConvertToXmlCompositor
             ' writes them back from GetSortedProperties and restores the type by member name.
             For Each passThru In xmlCompositor.PassthroughAttributes
-                type = passThru.Type
                 value = passThru.Value
-                lattrGroup.AddOrModifyProperty(passThru.Name, value, passThru.Type, False)
+                attrGroup.AddOrModifyProperty(passThru.Name, value, passThru.Type, False)
             Next
         End If
 
@@ -540,40 +536,39 @@ Partial Public Class ComponentDefinitionRoutines
         If xmlCompositor.RecordInfoAttributes IsNot Nothing Then
             For Each recInfoNameVal In xmlCompositor.RecordInfoAttributes
                 rivalue = recInfoNameVal.Value
-                lattrGroup.AddOrModifyRecordInfoProperty(recInfoNameVal.Name, rivalue)
+                attrGroup.AddOrModifyRecordInfoProperty(recInfoNameVal.Name, rivalue)
             Next
         End If
         If xmlCompositor.MarriageApplyTo IsNot Nothing Then
-            lattrGroup.MarriageApplyTo = xmlCompositor.MarriageApplyTo
+            attrGroup.MarriageApplyTo = xmlCompositor.MarriageApplyTo
         End If
         ' These structured members are taken over as they are, with no conversion, and are
         ' written back the same way.
         If xmlCompositor.Selects IsNot Nothing Then
-            lattrGroup.Selects = xmlCompositor.Selects
+            attrGroup.Selects = xmlCompositor.Selects
         End If
         If xmlCompositor.Joins IsNot Nothing Then
-            lattrGroup.Joins = xmlCompositor.Joins
+            attrGroup.Joins = xmlCompositor.Joins
         End If
         If xmlCompositor.Cluster IsNot Nothing Then
-            lattrGroup.Cluster = xmlCompositor.Cluster
+            attrGroup.Cluster = xmlCompositor.Cluster
         End If
         If xmlCompositor.OrderBys IsNot Nothing Then
-            lattrGroup.OrderBys = xmlCompositor.OrderBys
+            attrGroup.OrderBys = xmlCompositor.OrderBys
         End If
         If xmlCompositor.ControlsToFilter IsNot Nothing Then
-            lattrGroup.ControlsToFilter = xmlCompositor.ControlsToFilter
+            attrGroup.ControlsToFilter = xmlCompositor.ControlsToFilter
         End If
         If xmlCompositor.QueryDefinition IsNot Nothing Then
-            lattrGroup.QueryDefinition = ConvertFromXmlQueryDefinition(xmlCompositor.QueryDefinition)
+            attrGroup.QueryDefinition = ConvertFromXmlQueryDefinition(xmlCompositor.QueryDefinition)
         End If
         If xmlCompositor.Querys IsNot Nothing Then
-            lattrGroup.querys = ConvertFromXmlQuerys(xmlCompositor.Querys)
+            attrGroup.querys = ConvertFromXmlQuerys(xmlCompositor.Querys)
         End If
 
         If xmlCompositor.EventBindings IsNot Nothing Then
-            lattrGroup.eventBindings = ConvertFromXmlEventBindings(xmlCompositor.EventBindings)
+            attrGroup.eventBindings = ConvertFromXmlEventBindings(xmlCompositor.EventBindings)
         End If
-        Dim selectSize As Integer = 0
 
         ' Dispatch uses the enum member name so that the cases line up with the type strings
         ' in ConvertToXmlCompositor. Each attribute key written here must be accepted by the
@@ -587,19 +582,16 @@ Partial Public Class ComponentDefinitionRoutines
                 'pass through only
             Case "Footer"
                 If xmlCompositor.Layout IsNot Nothing Then
-                    lattrGroup.CreateOrUpdateAttribute("Layout", xmlCompositor.Layout)
-                    selectSize = selectSize + 1
+                    attrGroup.CreateOrUpdateAttribute("Layout", xmlCompositor.Layout)
                 End If
             Case "Header"
                 If xmlCompositor.Layout IsNot Nothing Then
-                    lattrGroup.CreateOrUpdateAttribute("Layout", xmlCompositor.Layout)
-                    selectSize = selectSize + 1
+                    attrGroup.CreateOrUpdateAttribute("Layout", xmlCompositor.Layout)
                 End If
 
             Case "Menu"
                 If xmlCompositor.Layout IsNot Nothing Then
-                    lattrGroup.CreateOrUpdateAttribute("Layout", xmlCompositor.Layout)
-                    selectSize = selectSize + 1
+                    attrGroup.CreateOrUpdateAttribute("Layout", xmlCompositor.Layout)
                 End If
             Case "Html"
                 'pass through only
@@ -610,10 +602,10 @@ Partial Public Class ComponentDefinitionRoutines
                 'pass through only
             Case "Literal"
                 If xmlCompositor.Field IsNot Nothing Then
-                    lattrGroup.CreateOrUpdateAttribute("Field", xmlCompositor.Field.ToString)
+                    attrGroup.CreateOrUpdateAttribute("Field", xmlCompositor.Field.ToString)
                 End If
                 If xmlCompositor.Table IsNot Nothing Then
-                    lattrGroup.CreateOrUpdateAttribute("Table", xmlCompositor.Table.ToString)
+                    attrGroup.CreateOrUpdateAttribute("Table", xmlCompositor.Table.ToString)
                 End If
             Case "Text"
                 'pass through only
@@ -634,7 +626,7 @@ Partial Public Class ComponentDefinitionRoutines
                 ' again, because IDictionary.Add throws on a duplicate key.
                 If xmlCompositor.SpecifiedItems IsNot Nothing Then
                     Dim attrs As IDictionary
-                    attrs = lattrGroup.GetAttributes()
+                    attrs = attrGroup.GetAttributes()
                     If attrs.Contains("SpecifiedItems") Then
                         attrs.Item("SpecifiedItems") = ConvertFromXmlNVList(xmlCompositor.SpecifiedItems)
                     Else
@@ -642,12 +634,12 @@ Partial Public Class ComponentDefinitionRoutines
                     End If
                 End If
                 If (xmlCompositor.ControlClass IsNot Nothing) Then
-                    lattrGroup.CreateOrUpdateAttribute("ControlClass", xmlCompositor.ControlClass.ToString)
+                    attrGroup.CreateOrUpdateAttribute("ControlClass", xmlCompositor.ControlClass.ToString)
                 End If
             Case "Aspx"
                 If xmlCompositor.SpecifiedItems IsNot Nothing Then
                     Dim attrs As IDictionary
-                    attrs = lattrGroup.GetAttributes()
+                    attrs = attrGroup.GetAttributes()
                     If attrs.Contains("SpecifiedItems") Then
                         attrs.Item("SpecifiedItems") = ConvertFromXmlNVList(xmlCompositor.SpecifiedItems)
                     Else
@@ -655,34 +647,28 @@ Partial Public Class ComponentDefinitionRoutines
                     End If
                 End If
                 If (xmlCompositor.ControlClass IsNot Nothing) Then
-                    lattrGroup.CreateOrUpdateAttribute("ControlClass", xmlCompositor.ControlClass.ToString)
+                    attrGroup.CreateOrUpdateAttribute("ControlClass", xmlCompositor.ControlClass.ToString)
                 End If
             Case "UserControl"
                 If xmlCompositor.Layout IsNot Nothing Then
-                    lattrGroup.CreateOrUpdateAttribute("Layout", xmlCompositor.Layout.ToString)
-                    selectSize = selectSize + 1
+                    attrGroup.CreateOrUpdateAttribute("Layout", xmlCompositor.Layout.ToString)
                 End If
             Case "Record"
                 If xmlCompositor.Table IsNot Nothing Then
-                    lattrGroup.CreateOrUpdateAttribute("Table", xmlCompositor.Table.ToString)
-                    selectSize = selectSize + 1
+                    attrGroup.CreateOrUpdateAttribute("Table", xmlCompositor.Table.ToString)
                 End If
                 If (xmlCompositor.RecordSource IsNot Nothing) Then
-                    lattrGroup.CreateOrUpdateAttribute("RecordSource", xmlCompositor.RecordSource.ToString)
-                    selectSize = selectSize + 1
+                    attrGroup.CreateOrUpdateAttribute("RecordSource", xmlCompositor.RecordSource.ToString)
                 End If
                 If xmlCompositor.Description IsNot Nothing Then
-                    lattrGroup.CreateOrUpdateAttribute("Description", xmlCompositor.Description)
-                    selectSize = selectSize + 1
+                    attrGroup.CreateOrUpdateAttribute("Description", xmlCompositor.Description)
                 End If
                 If xmlCompositor.PanelStyle IsNot Nothing Then
-                    lattrGroup.CreateOrUpdateAttribute("PanelStyle", xmlCompositor.PanelStyle.ToString)
-                    selectSize = selectSize + 1
+                    attrGroup.CreateOrUpdateAttribute("PanelStyle", xmlCompositor.PanelStyle.ToString)
                 End If
             Case "TableStatistic", "DataSource"
                 If xmlCompositor.Table IsNot Nothing Then
-                    lattrGroup.CreateOrUpdateAttribute("Table", xmlCompositor.Table.ToString)
-                    selectSize = selectSize + 1
+                    attrGroup.CreateOrUpdateAttribute("Table", xmlCompositor.Table.ToString)
                 End If
             Case "FieldFilter"
                 ' For FieldFilter the style is stored under the key FieldDisplayStyle, which
@@ -690,12 +676,11 @@ Partial Public Class ComponentDefinitionRoutines
                 ' Specified flag keeps the enum's default from being stored when the XML had
                 ' no value.
                 If (xmlCompositor.FieldValueStyleSpecified) Then
-                    lattrGroup.CreateOrUpdateAttribute("FieldDisplayStyle", xmlCompositor.FieldValueStyle)
-                    selectSize = selectSize + 1
+                    attrGroup.CreateOrUpdateAttribute("FieldDisplayStyle", xmlCompositor.FieldValueStyle)
                 End If
                 If xmlCompositor.SpecifiedItems IsNot Nothing Then
                     Dim attrs As IDictionary
-                    attrs = lattrGroup.GetAttributes()
+                    attrs = attrGroup.GetAttributes()
                     If attrs.Contains("SpecifiedItems") Then
                         attrs.Item("SpecifiedItems") = ConvertFromXmlNVList(xmlCompositor.SpecifiedItems)
                     Else
@@ -704,32 +689,29 @@ Partial Public Class ComponentDefinitionRoutines
                 End If
             Case "DateFilter"
                 If (xmlCompositor.FieldValueStyleSpecified) Then
-                    lattrGroup.CreateOrUpdateAttribute("FieldDisplayStyle", xmlCompositor.FieldValueStyle)
-                    selectSize = selectSize + 1
+                    attrGroup.CreateOrUpdateAttribute("FieldDisplayStyle", xmlCompositor.FieldValueStyle)
                 End If
             Case "SearchFilter"
                 'pass through only
             Case "Search"
                 If xmlCompositor.Layout IsNot Nothing Then
-                    lattrGroup.CreateOrUpdateAttribute("Layout", xmlCompositor.Layout.ToString)
-                    selectSize = selectSize + 1
+                    attrGroup.CreateOrUpdateAttribute("Layout", xmlCompositor.Layout.ToString)
                 End If
             Case "CategoryFilter"
                 'pass through only
             Case "FieldLabel"
                 If (xmlCompositor.FieldValueStyleSpecified) Then
-                    lattrGroup.CreateOrUpdateAttribute("FieldDisplayStyle", xmlCompositor.FieldValueStyle)
-                    selectSize = selectSize + 1
+                    attrGroup.CreateOrUpdateAttribute("FieldDisplayStyle", xmlCompositor.FieldValueStyle)
                 End If
             ' Selection keeps the style under FieldValueStyle instead, the key its save branch
             ' reads.
             Case "Selection"
                 If (xmlCompositor.FieldValueStyleSpecified) Then
-                    lattrGroup.CreateOrUpdateAttribute("FieldValueStyle", xmlCompositor.FieldValueStyle)
+                    attrGroup.CreateOrUpdateAttribute("FieldValueStyle", xmlCompositor.FieldValueStyle)
                 End If
                 If xmlCompositor.SpecifiedItems IsNot Nothing Then
                     Dim attrs As IDictionary
-                    attrs = lattrGroup.GetAttributes()
+                    attrs = attrGroup.GetAttributes()
                     If attrs.Contains("SpecifiedItems") Then
                         attrs.Item("SpecifiedItems") = ConvertFromXmlNVList(xmlCompositor.SpecifiedItems)
                     Else
@@ -738,39 +720,32 @@ Partial Public Class ComponentDefinitionRoutines
                 End If
             Case "RangeFilter"
                 If xmlCompositor.Layout IsNot Nothing Then
-                    lattrGroup.CreateOrUpdateAttribute("Layout", xmlCompositor.Layout.ToString)
-                    selectSize = selectSize + 1
+                    attrGroup.CreateOrUpdateAttribute("Layout", xmlCompositor.Layout.ToString)
                 End If
             Case "FieldSort"
                 'pass through only
             Case "Any"
                 If xmlCompositor.Layout IsNot Nothing Then
-                    lattrGroup.CreateOrUpdateAttribute("Layout", xmlCompositor.Layout.ToString)
-                    selectSize = selectSize + 1
+                    attrGroup.CreateOrUpdateAttribute("Layout", xmlCompositor.Layout.ToString)
                 End If
             Case "Button"
                 If xmlCompositor.Layout IsNot Nothing Then
-                    lattrGroup.CreateOrUpdateAttribute("Layout", xmlCompositor.Layout.ToString)
-                    selectSize = selectSize + 1
+                    attrGroup.CreateOrUpdateAttribute("Layout", xmlCompositor.Layout.ToString)
                 End If
             Case "Header"
                 If xmlCompositor.Layout IsNot Nothing Then
-                    lattrGroup.CreateOrUpdateAttribute("Layout", xmlCompositor.Layout.ToString)
-                    selectSize = selectSize + 1
+                    attrGroup.CreateOrUpdateAttribute("Layout", xmlCompositor.Layout.ToString)
                 End If
             Case "Footer"
                 If xmlCompositor.Layout IsNot Nothing Then
-                    lattrGroup.CreateOrUpdateAttribute("Layout", xmlCompositor.Layout.ToString)
-                    selectSize = selectSize + 1
+                    attrGroup.CreateOrUpdateAttribute("Layout", xmlCompositor.Layout.ToString)
                 End If
             Case "Table"
                 If xmlCompositor.Table IsNot Nothing Then
-                    lattrGroup.CreateOrUpdateAttribute("Table", xmlCompositor.Table.ToString)
-                    selectSize = selectSize + 1
+                    attrGroup.CreateOrUpdateAttribute("Table", xmlCompositor.Table.ToString)
                 End If
                 If xmlCompositor.PanelStyle IsNot Nothing Then
-                    lattrGroup.CreateOrUpdateAttribute("PanelStyle", xmlCompositor.PanelStyle.ToString)
-                    selectSize = selectSize + 1
+                    attrGroup.CreateOrUpdateAttribute("PanelStyle", xmlCompositor.PanelStyle.ToString)
                 End If
             ' FieldValue copies the most members. Every key set here has a matching case in
             ' the FieldValue branch of ConvertToXmlCompositor, so keys must be added to both
@@ -779,41 +754,41 @@ Partial Public Class ComponentDefinitionRoutines
                 ' The Specified flags tell whether the XML carried the value. Without them, a
                 ' missing Editable or AutoGenerateItems would be stored as False.
                 If (xmlCompositor.EditableSpecified) Then
-                    lattrGroup.CreateOrUpdateAttribute("Editable", xmlCompositor.Editable.ToString)
+                    attrGroup.CreateOrUpdateAttribute("Editable", xmlCompositor.Editable.ToString)
                 End If
                 If (xmlCompositor.AutoGenerateItemsSpecified) Then
-                    lattrGroup.CreateOrUpdateAttribute("AutoGenerateItems", xmlCompositor.AutoGenerateItems.ToString)
+                    attrGroup.CreateOrUpdateAttribute("AutoGenerateItems", xmlCompositor.AutoGenerateItems.ToString)
                 End If
                 If (xmlCompositor.FieldValueStyleSpecified) Then
-                    lattrGroup.CreateOrUpdateAttribute("FieldDisplayStyle", xmlCompositor.FieldValueStyle)
+                    attrGroup.CreateOrUpdateAttribute("FieldDisplayStyle", xmlCompositor.FieldValueStyle)
                 End If
                 If xmlCompositor.Field IsNot Nothing Then
-                    lattrGroup.CreateOrUpdateAttribute("Field", xmlCompositor.Field.ToString)
+                    attrGroup.CreateOrUpdateAttribute("Field", xmlCompositor.Field.ToString)
                 End If
                 If xmlCompositor.Table IsNot Nothing Then
-                    lattrGroup.CreateOrUpdateAttribute("Table", xmlCompositor.Table.ToString)
+                    attrGroup.CreateOrUpdateAttribute("Table", xmlCompositor.Table.ToString)
                 End If
                 If xmlCompositor.RecordSource IsNot Nothing Then
-                    lattrGroup.CreateOrUpdateAttribute("RecordSource", xmlCompositor.RecordSource.ToString)
+                    attrGroup.CreateOrUpdateAttribute("RecordSource", xmlCompositor.RecordSource.ToString)
                 End If
                 If xmlCompositor.UrlKey IsNot Nothing Then
-                    lattrGroup.CreateOrUpdateAttribute("UrlKey", xmlCompositor.UrlKey.ToString)
+                    attrGroup.CreateOrUpdateAttribute("UrlKey", xmlCompositor.UrlKey.ToString)
                 End If
                 If xmlCompositor.Description IsNot Nothing Then
-                    lattrGroup.CreateOrUpdateAttribute("Description", xmlCompositor.Description)
+                    attrGroup.CreateOrUpdateAttribute("Description", xmlCompositor.Description)
                 End If
                 If (xmlCompositor.Width IsNot Nothing) Then
-                    lattrGroup.CreateOrUpdateAttribute("Width", xmlCompositor.Width.ToString)
+                    attrGroup.CreateOrUpdateAttribute("Width", xmlCompositor.Width.ToString)
                 End If
                 If (xmlCompositor.NullValueText IsNot Nothing) Then
-                    lattrGroup.CreateOrUpdateAttribute("NullValueText", xmlCompositor.NullValueText.ToString)
+                    attrGroup.CreateOrUpdateAttribute("NullValueText", xmlCompositor.NullValueText.ToString)
                 End If
                 If (xmlCompositor.MaxItems IsNot Nothing) Then
-                    lattrGroup.CreateOrUpdateAttribute("MaxItems", xmlCompositor.MaxItems.ToString)
+                    attrGroup.CreateOrUpdateAttribute("MaxItems", xmlCompositor.MaxItems.ToString)
                 End If
                 If xmlCompositor.SpecifiedItems IsNot Nothing Then
                     Dim attrs As IDictionary
-                    attrs = lattrGroup.GetAttributes()
+                    attrs = attrGroup.GetAttributes()
                     If attrs.Contains("SpecifiedItems") Then
                         attrs.Item("SpecifiedItems") = ConvertFromXmlNVList(xmlCompositor.SpecifiedItems)
                     Else
@@ -822,48 +797,47 @@ Partial Public Class ComponentDefinitionRoutines
                 End If
             Case "Image"
                 If xmlCompositor.ImageUrl IsNot Nothing Then
-                    lattrGroup.CreateOrUpdateAttribute("ImageUrl", xmlCompositor.ImageUrl.ToString)
-                    selectSize = selectSize + 1
+                    attrGroup.CreateOrUpdateAttribute("ImageUrl", xmlCompositor.ImageUrl.ToString)
                 End If
             Case "FieldStatistic"
                 ' Same Specified pattern: statistic type and scope are stored only when the
                 ' XML carried them.
                 If xmlCompositor.FieldStatisticTypeSpecified Then
-                    lattrGroup.CreateOrUpdateAttribute("FieldStatisticType", xmlCompositor.FieldStatisticType)
+                    attrGroup.CreateOrUpdateAttribute("FieldStatisticType", xmlCompositor.FieldStatisticType)
                 End If
                 If xmlCompositor.FieldStatisticScopeSpecified Then
-                    lattrGroup.CreateOrUpdateAttribute("FieldStatisticScope", xmlCompositor.FieldStatisticScope)
+                    attrGroup.CreateOrUpdateAttribute("FieldStatisticScope", xmlCompositor.FieldStatisticScope)
                 End If
             Case "PagingControl"
                 If xmlCompositor.PaginationTypeSpecified Then
-                    lattrGroup.CreateOrUpdateAttribute("PaginationType", xmlCompositor.PaginationType)
+                    attrGroup.CreateOrUpdateAttribute("PaginationType", xmlCompositor.PaginationType)
                 End If
                 If xmlCompositor.Layout IsNot Nothing Then
-                    lattrGroup.CreateOrUpdateAttribute("Layout", xmlCompositor.Layout)
+                    attrGroup.CreateOrUpdateAttribute("Layout", xmlCompositor.Layout)
                 End If
                 If xmlCompositor.ControlName IsNot Nothing Then
-                    lattrGroup.CreateOrUpdateAttribute("ControlName", xmlCompositor.ControlName)
+                    attrGroup.CreateOrUpdateAttribute("ControlName", xmlCompositor.ControlName)
                 End If
             Case "Pagination"
                 If xmlCompositor.Layout IsNot Nothing Then
-                    lattrGroup.CreateOrUpdateAttribute("Layout", xmlCompositor.Layout)
+                    attrGroup.CreateOrUpdateAttribute("Layout", xmlCompositor.Layout)
                 End If
             Case "DatePagination"
                 If xmlCompositor.Layout IsNot Nothing Then
-                    lattrGroup.CreateOrUpdateAttribute("Layout", xmlCompositor.Layout)
+                    attrGroup.CreateOrUpdateAttribute("Layout", xmlCompositor.Layout)
                 End If
             ' ParameterBinding carries only its substitution variables, which are held outside
             ' the attribute dictionary.
             Case "ParameterBinding"
                 If xmlCompositor.Substitutions IsNot Nothing Then
-                    lattrGroup.SubstitutionVariables = xmlCompositor.Substitutions
+                    attrGroup.SubstitutionVariables = xmlCompositor.Substitutions
                 End If
             ' Types without a case here, such as Page, throw.
             Case Else
                 Throw New ArgumentException("Function ConvertFromXmlCompositor does not yet support this component type: " & xmlCompositor.Type.ToString)
         End Select
 
-        Return lattrGroup
+        Return attrGroup
     End Function
 
     ''' <summary>
@@ -928,15 +902,13 @@ Partial Public Class ComponentDefinitionRoutines
         Dim pagInfoVal As String
         Dim tableVal As String
         Dim passThruVal As String
-        Dim nameDictEntry As DictionaryEntry
 
         Select Case typeval
             ' Name and Type are already set above. Their cases below are empty only to keep
             ' them from reaching Case Else.
             Case "ImageButton", "LinkButton", "PushButton", "CategoryFilter", "FieldSort", "FieldLabel", "SearchFilter", "Html", "HyperLink", "Label", "Literal", "Text", "Selection", "RangeFilter", "TextBox"
                 Dim de As DictionaryEntry
-                For Each nameDictEntry In tempattrs
-                    de = DirectCast(nameDictEntry, DictionaryEntry)
+                For Each de In tempattrs
                     If Not de.Key Is Nothing Then
 
                         passThruVal = ""
@@ -977,11 +949,10 @@ Partial Public Class ComponentDefinitionRoutines
                     Else
                         Throw New ArgumentException("Empty attribute  is not supported in compositor type " & typeval)
                     End If
-                Next nameDictEntry
+                Next
             Case "TableStatistic", "DataSource"
                 Dim de As DictionaryEntry
-                For Each obj In tempattrs
-                    de = DirectCast(obj, DictionaryEntry)
+                For Each de In tempattrs
                     If Not de.Key Is Nothing Then
                         tableVal = ""
                         If Not de.Value Is Nothing Then
@@ -1006,8 +977,7 @@ Partial Public Class ComponentDefinitionRoutines
                 Next
             Case "Menu"
                 Dim de As DictionaryEntry
-                For Each obj In tempattrs
-                    de = DirectCast(obj, DictionaryEntry)
+                For Each de In tempattrs
                     If Not de.Key Is Nothing Then
                         layoutVal = ""
                         If Not de.Value Is Nothing Then
@@ -1032,8 +1002,7 @@ Partial Public Class ComponentDefinitionRoutines
                 Next
             Case "Search"
                 Dim de As DictionaryEntry
-                For Each obj In tempattrs
-                    de = DirectCast(obj, DictionaryEntry)
+                For Each de In tempattrs
                     If Not de.Key Is Nothing Then
                         layoutVal = ""
                         If Not de.Value Is Nothing Then
@@ -1060,8 +1029,7 @@ Partial Public Class ComponentDefinitionRoutines
             ' throwing.
             Case "FieldFilter", "DateFilter"
                 Dim de As DictionaryEntry
-                For Each obj In tempattrs
-                    de = DirectCast(obj, DictionaryEntry)
+                For Each de In tempattrs
                     If Not de.Key Is Nothing Then
                         myenumVal = ""
                         If Not de.Value Is Nothing Then
@@ -1083,8 +1051,7 @@ Partial Public Class ComponentDefinitionRoutines
                 Next
             Case "Image"
                 Dim de As DictionaryEntry
-                For Each obj In tempattrs
-                    de = DirectCast(obj, DictionaryEntry)
+                For Each de In tempattrs
                     If Not de.Key Is Nothing Then
                         imageUrlVal = ""
                         If Not de.Value Is Nothing Then
@@ -1109,8 +1076,7 @@ Partial Public Class ComponentDefinitionRoutines
                 Next
             Case "Any"
                 Dim de As DictionaryEntry
-                For Each obj In tempattrs
-                    de = DirectCast(obj, DictionaryEntry)
+                For Each de In tempattrs
                     If Not de.Key Is Nothing Then
                         layoutVal = ""
                         If Not de.Value Is Nothing Then
@@ -1135,8 +1101,7 @@ Partial Public Class ComponentDefinitionRoutines
                 Next
             Case "Footer"
                 Dim de As DictionaryEntry
-                For Each obj In tempattrs
-                    de = DirectCast(obj, DictionaryEntry)
+                For Each de In tempattrs
                     If Not de.Key Is Nothing Then
                         layoutVal = ""
                         If Not de.Value Is Nothing Then
@@ -1161,8 +1126,7 @@ Partial Public Class ComponentDefinitionRoutines
                 Next
             Case "Button"
                 Dim de As DictionaryEntry
-                For Each obj In tempattrs
-                    de = DirectCast(obj, DictionaryEntry)
+                For Each de In tempattrs
                     If Not de.Key Is Nothing Then
                         layoutVal = ""
                         If Not de.Value Is Nothing Then
@@ -1187,8 +1151,7 @@ Partial Public Class ComponentDefinitionRoutines
                 Next
             Case "Header"
                 Dim de As DictionaryEntry
-                For Each obj In tempattrs
-                    de = DirectCast(obj, DictionaryEntry)
+                For Each de In tempattrs
                     If Not de.Key Is Nothing Then
                         layoutVal = ""
                         If Not de.Value Is Nothing Then
@@ -1213,8 +1176,7 @@ Partial Public Class ComponentDefinitionRoutines
                 Next
             Case "PagingControl"
                 Dim de As DictionaryEntry
-                For Each obj In tempattrs
-                    de = DirectCast(obj, DictionaryEntry)
+                For Each de In tempattrs
                     If Not de.Key Is Nothing Then
                         pagInfoVal = ""
                         If Not de.Value Is Nothing Then
@@ -1247,9 +1209,7 @@ Partial Public Class ComponentDefinitionRoutines
                 Next
             Case "FieldValue"
                 Dim de As DictionaryEntry
-                For Each nameDictEntry In tempattrs
-                    de = DirectCast(nameDictEntry, DictionaryEntry)
-
+                For Each de In tempattrs
                     If Not de.Key Is Nothing Then
                         Dim val As String
                         val = ""
@@ -1300,9 +1260,7 @@ Partial Public Class ComponentDefinitionRoutines
                 Next
             Case "Record"
                 Dim de As DictionaryEntry
-                For Each nameDictEntry In tempattrs
-                    de = DirectCast(nameDictEntry, DictionaryEntry)
-
+                For Each de In tempattrs
                     If Not de.Key Is Nothing Then
                         Dim val As String
                         val = ""
@@ -1334,9 +1292,7 @@ Partial Public Class ComponentDefinitionRoutines
                 Next
             Case "Table"
                 Dim de As DictionaryEntry
-                For Each nameDictEntry In tempattrs
-                    de = DirectCast(nameDictEntry, DictionaryEntry)
-
+                For Each de In tempattrs
                     If Not de.Key Is Nothing Then
                         Dim val As String
                         val = ""
@@ -1368,9 +1324,7 @@ Partial Public Class ComponentDefinitionRoutines
                 Next
             Case "FieldStatistic"
                 Dim de As DictionaryEntry
-                For Each nameDictEntry In tempattrs
-                    de = DirectCast(nameDictEntry, DictionaryEntry)
-
+                For Each de In tempattrs
                     If Not de.Key Is Nothing Then
                         Dim val As String
                         val = ""
@@ -1400,9 +1354,7 @@ Partial Public Class ComponentDefinitionRoutines
                 Next
             Case "UserControl"
                 Dim de As DictionaryEntry
-                For Each nameDictEntry In tempattrs
-                    de = DirectCast(nameDictEntry, DictionaryEntry)
-
+                For Each de In tempattrs
                     If Not de.Key Is Nothing Then
                         Dim val As String
                         val = ""
@@ -1428,9 +1380,7 @@ Partial Public Class ComponentDefinitionRoutines
                 Next
             Case "Pagination"
                 Dim de As DictionaryEntry
-                For Each nameDictEntry In tempattrs
-                    de = DirectCast(nameDictEntry, DictionaryEntry)
-
+                For Each de In tempattrs
                     If Not de.Key Is Nothing Then
                         Dim val As String
                         val = ""
@@ -1456,9 +1406,7 @@ Partial Public Class ComponentDefinitionRoutines
                 Next
             Case "DatePagination"
                 Dim de As DictionaryEntry
-                For Each nameDictEntry In tempattrs
-                    de = DirectCast(nameDictEntry, DictionaryEntry)
-
+                For Each de In tempattrs
                     If Not de.Key Is Nothing Then
                         Dim val As String
                         val = ""
@@ -1488,8 +1436,7 @@ Partial Public Class ComponentDefinitionRoutines
                 tempComp.Substitutions = attrGroup.SubstitutionVariables
             Case "TabContainer"
                 Dim de As DictionaryEntry
-                For Each obj In tempattrs
-                    de = DirectCast(obj, DictionaryEntry)
+                For Each de In tempattrs
                     If Not de.Key Is Nothing Then
                         Dim val As String
                         val = ""
@@ -1513,8 +1460,7 @@ Partial Public Class ComponentDefinitionRoutines
                 Next
             Case "TabPanel"
                 Dim de As DictionaryEntry
-                For Each obj In tempattrs
-                    de = DirectCast(obj, DictionaryEntry)
+                For Each de In tempattrs
                     If Not de.Key Is Nothing Then
                         Dim val As String
                         val = ""
@@ -1538,8 +1484,7 @@ Partial Public Class ComponentDefinitionRoutines
                 Next
             Case "UpdatePanel"
                 Dim de As DictionaryEntry
-                For Each obj In tempattrs
-                    de = DirectCast(obj, DictionaryEntry)
+                For Each de In tempattrs
                     If Not de.Key Is Nothing Then
                         ' UpdatePanel takes no attributes of its own. Any key besides Type and
                         ' Name throws.
@@ -1555,8 +1500,7 @@ Partial Public Class ComponentDefinitionRoutines
                 Next
             Case "CustomControl"
                 Dim de As DictionaryEntry
-                For Each obj In tempattrs
-                    de = DirectCast(obj, DictionaryEntry)
+                For Each de In tempattrs
                     If Not de.Key Is Nothing Then
                         Dim val As String
                         val = ""
@@ -1578,8 +1522,7 @@ Partial Public Class ComponentDefinitionRoutines
                 Next
             Case "OrderSort"
                 Dim de As DictionaryEntry
-                For Each obj In tempattrs
-                    de = DirectCast(obj, DictionaryEntry)
+                For Each de In tempattrs
                     If Not de.Key Is Nothing Then
                         Dim val As String
                         val = ""
@@ -1611,8 +1554,7 @@ Partial Public Class ComponentDefinitionRoutines
                 Next
             Case "Aspx"
                 Dim de As DictionaryEntry
-                For Each obj In tempattrs
-                    de = DirectCast(obj, DictionaryEntry)
+                For Each de In tempattrs
                     If Not de.Key Is Nothing Then
                         Dim val As String
                         val = ""
@@ -1640,8 +1582,7 @@ Partial Public Class ComponentDefinitionRoutines
                 Next
             Case "DataSource"
                 Dim de As DictionaryEntry
-                For Each obj In tempattrs
-                    de = DirectCast(obj, DictionaryEntry)
+                For Each de In tempattrs
                     If Not de.Key Is Nothing Then
                         Dim val As String
                         val = ""
@@ -1917,10 +1858,7 @@ Partial Public Class ComponentDefinitionRoutines
 
         Dim i As Integer = 0
 
-        Dim nameDictEntry As DictionaryEntry
-        For Each nameDictEntry In nvlist
-            Dim nv As DictionaryEntry
-            nv = DirectCast(nameDictEntry, DictionaryEntry)
+        For Each nv As DictionaryEntry In nvlist
 
             Dim xmlNV As New Generated.PassThroughNVType()
             xmlNV.Name = DirectCast(nv.Key, String)
@@ -1960,10 +1898,7 @@ Partial Public Class ComponentDefinitionRoutines
         Dim xmlNVPairsList() As Generated.NameValueType = New Generated.NameValueType(nvlist.Count - 1) {}
 
         Dim i As Integer = 0
-        Dim nameDictEntry As DictionaryEntry
-        For Each nameDictEntry In nvlist
-            Dim nv As DictionaryEntry
-            nv = DirectCast(nameDictEntry, DictionaryEntry)
+        For Each nv As DictionaryEntry In nvlist
 
             Dim xmlNV As New Generated.NameValueType()
             xmlNV.Name = DirectCast(nv.Key, String)
@@ -1993,7 +1928,7 @@ Partial Public Class ComponentDefinitionRoutines
 
     'getLanguageCode maps the designer UI culture to that language's HTML RTE culture
     'selections from http://docs.telerik.com/devtools/winforms/common-features/spell-checking#spell-check-dictionaries 
-    Private Shared Function getLanguageCode(ByVal l As String) As String
+    Private Shared Function getLanguageCode(ByVal culture As String) As String
 
         ' Row i holds the display name in column 0 and the code in column 1, and the lookup
         ' pairs them by index. Both columns must stay in step when rows are added. Several
@@ -2118,9 +2053,9 @@ Partial Public Class ComponentDefinitionRoutines
         ' whole part, so "et-EE" gives "et" while "Estonian" is not taken for "es".
         For i = 0 To UBound(langString, 1)
             cmp = langString(i, 0)
-            If l.ToLowerInvariant.Contains(cmp.ToLowerInvariant) _
-                Or (l.ToLowerInvariant & "-").StartsWith(langString(i, 1) & "-") _
-                Or langString(i, 1).Contains(l.ToLowerInvariant) Then
+            If culture.ToLowerInvariant.Contains(cmp.ToLowerInvariant) _
+                Or (culture.ToLowerInvariant & "-").StartsWith(langString(i, 1) & "-") _
+                Or langString(i, 1).Contains(culture.ToLowerInvariant) Then
                 Return langString(i, 1)
             End If
         Next
