@@ -16,7 +16,7 @@ Partial Public Class ComponentDefinitionRoutines
     ''' <summary>
     ''' Tab character. It starts the first data line under each SELECT: and FROM: header.
     ''' </summary>
-    Public Const SQLDataLineSeparator As String = Chr(9)
+    Public Const SQLDataLineSeparator As String = vbTab
     Public Const SQLKeyWordSeparator As String = ""
 
 
@@ -97,7 +97,7 @@ Partial Public Class ComponentDefinitionRoutines
                 opts = GalvaVik.Designer.AppInfoSettings.Current.GetOptionValue("RichTextMenuToolbar", "GeneralAppOptions/WebPageOptions/RichTextEditorControls/RTETableControls", deviceSize)
                 Return opts
 
-            Case "RTEHTMLEncodeDefault".ToString
+            Case "RTEHTMLEncodeDefault"
                 opts = GalvaVik.Designer.AppInfoSettings.Current.GetOptionValue("DisplayTextAs", "GeneralAppOptions/TextControls", deviceSize)
                 ' An unset option and "HTML source" both mean encode. Any other display setting
                 ' gives "False".
@@ -110,7 +110,7 @@ Partial Public Class ComponentDefinitionRoutines
                 End If
             ' Unlike RTEHTMLEncodeDefault, this case returns the stored option text itself
             ' whenever one is set.
-            Case "HTMLEncodeValue".ToString
+            Case "HTMLEncodeValue"
                 If IsNothing(appOpts) Then
                     Return "True"
                 Else
@@ -130,7 +130,6 @@ Partial Public Class ComponentDefinitionRoutines
                 Return opts
 
             Case "Language"
-                lang = ""
                 ' The session must hold DesignerUICulture; a missing item makes ToString throw.
                 lang = GalvaVik.Designer.SessionState.Item("DesignerUICulture").ToString
                 Return getLanguageCode(lang)
@@ -376,8 +375,8 @@ Partial Public Class ComponentDefinitionRoutines
         If IsNothing(join) Then
             Return str
         End If
-        Dim leftTable, leftAlias As String
-        Dim rightTable, rightAlias As String
+        Dim leftTable As String
+        Dim rightTable As String
         Dim tableAlias As String
         Dim leftEncodedTable As String
         Dim rightEncodedTable As String
