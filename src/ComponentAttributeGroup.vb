@@ -36,7 +36,7 @@ Public Class ComponentAttributeGroup
     ''' The list of all the attribute names in this compositor
     ''' </summary>
     Private attributes As New SortedList(0)
-    Private _marriage As String()
+    Private _marriageApplyTo As String()
     Private _queryDefinition As QueryDefinition
     Private _selects As Generated.SelectType()
     Private _joins As Generated.JoinsListType()
@@ -725,17 +725,15 @@ Public Class ComponentAttributeGroup
         Dim attrHash As IDictionary = GetAttributes()
         Dim FV_ENUMS As String = ComponentAttributeType.SpecifiedItems
         Dim attrKey As String
-        Dim keyValuePairs As DictionaryEntry
 
 
         GetFVEnumerations = Nothing
         ' The key match is exact and case-sensitive. The result is Nothing when SpecifiedItems was
         ' never set.
         For Each entry As DictionaryEntry In attrHash
-            keyValuePairs = entry
-            attrKey = CType(keyValuePairs.Key, String)
+            attrKey = CType(entry.Key, String)
             If attrKey.Equals(FV_ENUMS) Then
-                GetFVEnumerations = CType(keyValuePairs.Value, ArrayList)
+                GetFVEnumerations = CType(entry.Value, ArrayList)
                 Exit For
             End If
         Next
@@ -1414,10 +1412,10 @@ Public Class ComponentAttributeGroup
 
     Public Property MarriageApplyTo() As String()
         Get
-            Return _marriage
+            Return _marriageApplyTo
         End Get
         Set(ByVal Value As String())
-            _marriage = Value
+            _marriageApplyTo = Value
         End Set
     End Property
 

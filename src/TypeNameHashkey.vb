@@ -41,7 +41,7 @@ Public Class TypeNameHashkey
 
     Public Overrides Function GetHashCode() As Integer
         ' Hashes the dotted form that Equals compares, so a key with no type hashes its Name alone.
-        If Type <> "" Then Return GetKey2(Name, Type)
+        If Type <> "" Then Return GetKeyHash(Name, Type)
         Return (Name & "").GetHashCode()
     End Function
 
@@ -58,7 +58,7 @@ Public Class TypeNameHashkey
         Return True
     End Function
 
-    Private Function GetKey2(ByVal name As String, ByVal type As String) As Integer
+    Private Function GetKeyHash(ByVal name As String, ByVal type As String) As Integer
         Dim bindingKey As String = type + "." + name
         Return bindingKey.GetHashCode()
 

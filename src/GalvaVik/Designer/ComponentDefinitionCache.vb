@@ -6,10 +6,10 @@ Namespace Global.GalvaVik.Designer
 ''' </summary>
 Public Class ComponentDefinitionCache
 
-    Public Shared Function GetComponentDefinition(ByVal cbfPath As String, ByVal writeMode As Boolean) _
+    Public Shared Function GetComponentDefinition(ByVal cdfPath As String, ByVal writeMode As Boolean) _
         As GalvaVik.Designer.Cdf.ComponentDefinition
 
-        Return CacheUtilsCdf.GetComponentDefinition(cbfPath)
+        Return CacheUtilsCdf.GetComponentDefinition(cdfPath)
 
     End Function
 
